@@ -1,0 +1,20 @@
+using System;
+using System.Runtime.InteropServices;
+using System.Windows.Forms;
+using System.IO;
+
+[StructLayout(LayoutKind.Auto, CharSet = CharSet.Auto)]
+public class Module1
+{
+	public static void main()
+	{
+		// The control is never shown; it only stores and returns the text.
+		var textbox = new RichTextBox();
+		textbox.Text = "Hello World of Winforms";
+		string hello = textbox.Text;
+		Console.WriteLine(hello);
+		File.WriteAllText(@"C:\Users\jdoe\Desktop\test.txt", hello);
+		// Keeps the console open until a key is pressed.
+		Console.ReadKey();
+	}
+}

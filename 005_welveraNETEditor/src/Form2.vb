@@ -1,0 +1,673 @@
+Imports System.Drawing.Printing
+Imports System.ComponentModel
+Imports Microsoft.Win32
+Imports LinqXmlData
+Imports System.Text.RegularExpressions
+Imports System.IO
+Imports System.Xml
+Public Class Form2
+
+    Public high As Boolean = True
+    ''' <summary>
+    ''' A segment is coloured only when it equals an entry as a whole, so "End" inside "EndIf" is
+    ''' not highlighted.
+    ''' </summary>
+    Public keywords As String() = New String() {"AddHandler", "AddressOf", "Alias", "And", "AndAlso", "As", _
+                                               "Boolean", "ByRef", "Byte", "ByVal", "Call", "Case", _
+                                               "Catch", "CBool", "CByte", "CChar", "CDate", "CDec", _
+                                               "CDbl", "CInt", "Class", "CLng", "CObj", "Const", "Continue", _
+                                               "CShort", "CSng", "CStr", "CType", _
+                                               "Declare", "Default", "DefaultStyleSheet", "Delegate", "Dim", "DirectCast", "Do", _
+                                               "Each", "Else", "ElseIf", "End", "Enum", "Equals", "Erase", "Error", _
+                                               "Event", "Exit", "Explicit", "False", "Finally", "For", "Friend", "From", "Function", _
+                                               "Get", "GetType", "GoSub", "GoTo", "Group", _
+                                               "Handles", "If", "Implements", "Imports", "In", "Inherits", "Interface", "Into", "Is", "IsNot", _
+                                               "Join", "Let", "Lib", "Like", "LongCount", "Loop", _
+                                               "Max", "Me", "Min", "Mod", "Module", "MustInherit", "MustOverride", "My", "MyBase", "MyClass", _
+                                               "Namespace", "New", "Next", "Not", "Nothing", "NotInheritable", "NotOverridable", "Off", "On", "Option", _
+                                               "Optional", "Or", "Order", "OrElse", "Overloads", "Overridable", "Overrides", _
+                                               "ParamArray", "Partial", "Preserve", "Private", "Property", "Protected", "Public", "RaiseEvent", _
+                                               "ReadOnly", "ReDim", "RemoveHandler", "Resume", "Return", "Select", "Set", "Shadows", "Shared", "Skip", _
+                                               "Static", "Step", "Stop", "Structure", "Sub", "Sum", "SyncLock", "Take", "Then", "Throw", _
+                                               "To", "True", "Try", "TypeOf", "Unicode", "Until", "Variant", "When", "Where", "While", _
+                                               "With", "WithEvents", "WriteOnly", "Xor", "Using", "CSByte", "CUInt", "CULng", "CUShort"}
+    ''' <summary>
+    ''' Type names are coloured DeepSkyBlue instead of the Blue used for keywords.
+    ''' </summary>
+    Public keywords2 As String() = New String() {"Char", "Date", "Decimal", "Double", "Integer", "Long", "Object", "Short", "Single", "String", "SByte", "UInteger", "ULong", "UShort"}
+
+    Public doparse As Boolean = True
+
+    Private Sub Build_VB(ByVal Output As String)
+        ' CompilerVersion picks the VB compiler used by VBCodeProvider. The System.Core and
+        ' System.Xml.Linq references below are added only for "v3.5".
+        Dim Version As String = "v3.5"
+
+        Dim d As New Dictionary(Of String, String)
+        d.Add("CompilerVersion", Version)
+        Dim VbProvider As New Microsoft.VisualBasic.VBCodeProvider(d)
+        TextBox1.Text = ""
+
+
+        Dim comp_params As New CodeDom.Compiler.CompilerParameters
+
+        Dim atype As String = "Executable"
+        If atype = "Executable" Then
+            comp_params.GenerateExecutable = True
+            ' The extension is added here, so callers pass the path without one.
+            Output = Output & ".exe"
+        ElseIf atype = "Class Library" Then
+            comp_params.GenerateExecutable = False
+            Output = Output & ".dll"
+        End If
+
+        comp_params.OutputAssembly = Output
+
+        ' Add references
+        comp_params.ReferencedAssemblies.Add("System.dll")
+        comp_params.ReferencedAssemblies.Add("mscorlib.dll")
+        If Version = "v3.5" Then
+            comp_params.ReferencedAssemblies.Add("System.Core.dll")
+            comp_params.ReferencedAssemblies.Add("System.Xml.Linq.dll")
+        End If
+
+
+        comp_params.ReferencedAssemblies.Add("System.Data.dll")
+        comp_params.ReferencedAssemblies.Add("System.Xml.dll")
+
+        comp_params.ReferencedAssemblies.Add("System.Drawing.dll")
+        comp_params.ReferencedAssemblies.Add("System.Windows.Forms.dll")
+        comp_params.ReferencedAssemblies.Add("Microsoft.VisualBasic.dll")
+
+
+        ' The editor text is written over the file and read back, so the compiler gets exactly
+        ' what is on disk.
+        My.Computer.FileSystem.WriteAllText(address.Text, code.Text, False)
+        Dim x As String = My.Computer.FileSystem.ReadAllText(address.Text)
+
+        Dim comp_result As CodeDom.Compiler.CompilerResults = VbProvider.CompileAssemblyFromSource(comp_params, x)
+
+        ' Outputs
+        If comp_result.Errors.Count > 0 Then
+            TextBox1.ForeColor = Color.Red
+            For Each err As CodeDom.Compiler.CompilerError In comp_result.Errors
+                ' Each error gets its line number, error number and message, followed by a blank
+                ' line.
+                TextBox1.Text = TextBox1.Text & "Line number " & err.Line & ", Error Number: " & err.ErrorNumber & ", '" & err.ErrorText & ";" & System.Environment.NewLine & System.Environment.NewLine
+
+            Next
+        Else
+            'Success
+            TextBox1.ForeColor = Color.Blue
+            TextBox1.Text = "Success"
+
+        End If
+
+
+
+    End Sub
+
+#Region "Buttons"
+
+    Private Sub SaveToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveToolStripMenuItem.Click
+        SaveCode()
+    End Sub
+
+    Private Sub OpenToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenToolStripMenuItem.Click
+        OpenCode()
+
+    End Sub
+
+    Private Sub RefreshToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefreshToolStripMenuItem.Click
+        ' Same rebuild as OpenCode. doparse stays False until every line has been appended.
+        doparse = False
+        If code.Text <> "" Then
+            ' RichTextBox stores line breaks as Chr(10), so this split gives one element per
+            ' visible line.
+            Dim stra() As String = code.Text.Split(CChar(Chr(10)))
+            code.Clear()
+            Dim animal As String
+            Dim Random As Integer
+            For Random = 0 To stra.Length - 1
+                animal = stra(Random)
+                If Random = stra.Length - 1 Then
+                    ParseAll(animal, True)
+                Else
+                    ParseAll(animal, False)
+                End If
+            Next
+        End If
+        doparse = True
+    End Sub
+
+    Private Sub BuildToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BuildToolStripMenuItem.Click
+        Compile()
+    End Sub
+
+    Private Sub RunToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RunToolStripMenuItem.Click
+        Dim stringutils As New FileUtils
+        Dim blah() As String = stringutils.StringParser(address.Text, ".")
+        Process.Start(blah(0) & ".exe")
+    End Sub
+
+    Private Sub OnToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OnToolStripMenuItem.Click
+        high = True
+    End Sub
+
+    Private Sub OffToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OffToolStripMenuItem.Click
+        high = False
+    End Sub
+
+#End Region
+
+    Private Sub address_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles address.TextChanged
+        ' Open is enabled only while the path names an existing file.
+        If My.Computer.FileSystem.FileExists(address.Text) Then
+            OpenToolStripMenuItem.Enabled = True
+        Else
+            OpenToolStripMenuItem.Enabled = False
+        End If
+    End Sub
+
+    Private Sub OpenCode()
+        Try
+            ' Set before LoadFile so the TextChanged events from loading and rebuilding do not run
+            ' ParseLine.
+            doparse = False
+            code.LoadFile(address.Text, RichTextBoxStreamType.PlainText)
+
+            If code.Text <> "" Then
+                Dim stra() As String = code.Text.Split(CChar(Chr(10)))
+                code.Clear()
+                Dim animal As String
+                Dim Random As Integer
+                For Random = 0 To stra.Length - 1
+                    animal = stra(Random)
+                    If Random = stra.Length - 1 Then
+                        ParseAll(animal, True)
+                    Else
+                        ParseAll(animal, False)
+                    End If
+                Next
+            End If
+
+            doparse = True
+        Catch ex As Exception
+            MsgBox(ex)
+        End Try
+
+        Dim o() As String = StringParserArrDs(address.Text, New String() _
+        {"\"})
+
+        ' The last path piece is the file name shown in the title bar.
+        Me.Text = "Visual Basic.NET Editor" & " - " & o(UBound(o))
+    End Sub
+
+    Private Sub SaveCode()
+
+        Dim o As String = address.Text
+        Try
+            ' The folder only needs creating when the file itself does not exist yet.
+            If Not My.Computer.FileSystem.FileExists(o) Then
+                Dim thing As Integer = 0
+                Dim thing2 As Integer
+                ' thing ends up at the index of the last backslash.
+                For thing2 = 0 To o.Length - 1
+                    Dim a As String = o(thing2)
+                    If a = "\" Then
+                        thing = thing2
+                    End If
+                Next
+                Dim ASS As String = ""
+                Dim TH As Integer
+                ' Copies up to and including that backslash. "C:\src\app\m.vb" gives
+                ' "C:\src\app\".
+                For TH = 0 To thing
+                    ASS = ASS & o(TH)
+                Next
+
+                If Not My.Computer.FileSystem.DirectoryExists(ASS) Then
+                    My.Computer.FileSystem.CreateDirectory(ASS)
+                End If
+            End If
+            code.SaveFile(address.Text, RichTextBoxStreamType.PlainText)
+        Catch ex As Exception
+            MsgBox("Error Saving File")
+        End Try
+
+    End Sub
+
+    '  Routine for:
+    '      Saving
+    '      Naming
+    '      Compiling
+    '  vb.NET only
+    Public Sub Compile()
+
+        ' Saves first so the file on disk matches the editor before building.
+        SaveCode()
+
+        Dim stringutils As New FileUtils
+        Dim blah() As String = stringutils.StringParser(address.Text, ".")
+
+        ' Build_VB adds ".exe" to this base name, and Run starts the same split's first piece plus
+        ' ".exe". Both must build the name the same way or Run starts a different file.
+        Build_VB(blah(0))
+
+    End Sub
+
+    Sub ParseAll(ByVal line As String, ByVal endingb As Boolean)
+        ' Split on a capturing group keeps each delimiter as its own element, so the segments join
+        ' back to the exact line text.
+        Dim spaceSplitter As New Regex("([ \t{}()<>:;$,])")
+
+        Dim Result As String() = spaceSplitter.Split(line)
+
+        Dim segmentendb As Boolean = endingb
+
+        Dim iscomment As Boolean = False
+
+        Dim i As Integer
+        For i = 0 To Result.Length - 1
+            Dim segment As String = Result(i)
+
+            code.SelectionColor = Color.Black
+            code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Regular)
+
+
+            ' The green text runs from the first apostrophe in the line to its end and already
+            ' holds every later segment, so the loop stops here.
+            If segment = "'" OrElse segment.StartsWith("'") Then
+                Dim endingindex As Integer = line.IndexOf("'")
+                If endingindex = 0 Or endingindex > 0 Then
+
+                    Dim newsystr As String = line.Substring(endingindex, line.Length - endingindex)
+
+                    code.SelectionColor = Color.Green
+                    code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Regular)
+
+                    code.SelectedText = newsystr
+
+                End If
+                Exit For
+            ElseIf segment Like """*" Then
+
+                If iscomment = True Then
+                    iscomment = False
+                Else
+                    iscomment = True
+                End If
+
+                If segment Like """*""" Then
+                    iscomment = False
+                End If
+
+                code.SelectionColor = Color.IndianRed
+                code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
+
+            ElseIf segment Like "*""" Then
+
+                code.SelectionColor = Color.IndianRed
+                code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
+                iscomment = False
+
+            End If
+
+            If segment Like "'*" Then
+
+                If iscomment = True Then
+                    iscomment = False
+                Else
+                    iscomment = True
+                End If
+
+                If segment Like "'*'" Then
+                    iscomment = False
+                End If
+
+                code.SelectionColor = Color.IndianRed
+                code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
+
+
+            ElseIf segment Like "*'" Then
+
+                code.SelectionColor = Color.IndianRed
+                code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
+                iscomment = False
+
+            End If
+
+            If iscomment = True Then
+
+                code.SelectionColor = Color.IndianRed
+                code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
+
+            End If
+
+            If iscomment = False Then
+
+
+                Dim h As Integer
+                For h = 0 To keywords.Length - 1
+
+                    If keywords(h) = segment Then
+
+
+                        code.SelectionColor = Color.Blue
+                        code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
+                        Exit For
+
+                    End If
+                Next
+
+                Dim w As Integer
+                For w = 0 To keywords2.Length - 1
+
+                    If keywords2(w) = segment Then
+
+
+                        code.SelectionColor = Color.DeepSkyBlue
+                        code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
+                        Exit For
+
+                    End If
+                Next
+
+            End If
+
+            code.SelectedText = segment
+
+
+        Next
+
+
+        ' Chr(10) goes after every line but the last, so the rebuilt text has as many lines as the
+        ' split gave.
+        If segmentendb = False Then
+            code.SelectedText = Chr(10)
+        End If
+
+
+    End Sub
+
+    ''' <summary>
+    ''' Splits on any of the given delimiters and drops empty tokens. A delimiter inside double
+    ''' quotes stays in the token. "C:\src\m.vb" split on "\" gives {"C:", "src", "m.vb"}. An empty
+    ''' string gives an empty array.
+    ''' </summary>
+    Function StringParserArrDs(ByVal StringToParse As String, ByVal DelimeterChars As String()) As String()
+
+        ' This is the string Tokenizer
+        ' The DelimeterChars are any characters that you want to separate the string at such as ,
+        ' Delimiters inside double quotes are kept as part of the token.
+
+        ' Declare Variables
+        Dim SplitArray(-1) As String
+        Dim StoredChar As String
+        Dim StoredString As String
+        Dim Counting As Integer
+        Dim stringopen As Boolean = False
+
+        StoredChar = ""
+        StoredString = ""
+        ' Loop through all chars in StringToParse
+        For Counting = 0 To StringToParse.Length - 1 Step 1
+            ' Setup StoredChar as the next char to read
+            StoredChar = StringToParse(Counting)
+
+            ' Each Chr(34) toggles stringopen, so delimiters between a pair of quotes are kept.
+            If StoredChar = Chr(34) Then
+                If stringopen = False Then
+                    stringopen = True
+                ElseIf stringopen = True Then
+                    stringopen = False
+                End If
+            End If
+
+            ' Check whether StoredChar is one of the delimiter chars passed into the Function
+            Dim chars As Boolean = False
+            For Each Letter As String In DelimeterChars
+
+                If StoredChar = Letter Then
+                    chars = True
+                End If
+
+            Next
+
+            If chars = True Then
+
+                If stringopen = False Then
+
+                    ' Add the stored token to the array, then start a new one
+                    If StoredString <> "" Then
+                        ReDim Preserve SplitArray(UBound(SplitArray) + 1)
+                        SplitArray(UBound(SplitArray)) = StoredString
+                    End If
+
+                    StoredString = ""
+                ElseIf stringopen = True Then
+                    StoredString = StoredString & StoredChar
+                End If
+            Else
+                ' Add if it isn't a delimited character at all
+                StoredString = StoredString & StoredChar
+            End If
+            ' Now in case this is the last char add to the array
+            If Counting = StringToParse.Length - 1 Then
+                If StoredString <> "" Then
+                    ReDim Preserve SplitArray(UBound(SplitArray) + 1)
+                    SplitArray(UBound(SplitArray)) = StoredString
+                End If
+                StoredString = ""
+            End If
+
+        Next
+        Return SplitArray
+
+    End Function
+
+    Sub ParseLine()
+
+        ' With highlighting off, text typed after this point is black.
+        If high = False Then
+
+            code.SelectionColor = Color.Black
+
+        End If
+
+        ' doparse is False while OpenCode or Refresh rebuilds the whole text, so this per-line
+        ' pass does not run during that rebuild.
+        If doparse = True And high = True Then
+
+            Dim rawwords As String()
+
+
+            Dim caretstart As Integer = 0
+            Dim caretend As Integer = 0
+
+            ' At caret position 0 this leaves caretstart at -1, so line stays empty and the
+            ' recolouring block below is skipped.
+            caretstart = code.SelectionStart - 1
+
+            ' Walks back from the character before the caret to the one after the previous
+            ' Chr(10).
+            Do Until caretstart < 1
+                If code.Text.Chars(caretstart) = Chr(10) Then
+                    caretstart += 1
+                    Exit Do
+                Else
+                End If
+
+                caretstart -= 1
+            Loop
+
+            ' When no Chr(10) follows the caret, the For loop ends with caretend equal to
+            ' code.Text.Length, so the substring runs to the end of the text.
+            For caretend = code.SelectionStart To code.Text.Length - 1
+                If code.Text.Chars(caretend) = Chr(10) Then
+                    Exit For
+                End If
+            Next
+
+
+            Dim line As String = ""
+
+            If caretstart = 0 Or caretstart > 0 Then
+
+                line = code.Text.Substring(caretstart, caretend - caretstart)
+
+            End If
+
+
+            Dim truecaretpos As Integer = code.SelectionStart
+            Dim truecaretlen As Integer = code.SelectionLength
+
+            ' The capture group keeps the delimiters in rawwords, so adding each word's length to
+            ' i keeps i on that word's position in code.Text.
+            Dim spaceSplitter As New Regex("([ \t{}()<>:;$,])")
+
+            rawwords = spaceSplitter.Split(line)
+
+            Dim rawlen As Integer
+            Dim i As Integer = caretstart
+
+            If i = 0 Or i > 0 Then
+
+                ' iscomment marks being inside a double-quoted string across words. A word that
+                ' both opens and closes the quotes, such as "abc", leaves it False.
+                Dim iscomment As Boolean = False
+
+                Dim word As String
+                For Each word In rawwords
+
+                    code.SelectionStart = i
+                    code.SelectionLength = word.Length
+
+                    code.SelectionColor = Color.Black
+                    code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Regular)
+
+                    ' A word that starts with an apostrophe but does not end with one turns the
+                    ' rest of the line green and stops the scan.
+                    If word Like "'*" And Not word Like "'*'" Then
+
+                        ' Length of the rest of the line from i onward. For example, a
+                        ' 20-character line with the quote at offset 8 gives 12.
+                        rawlen = line.Length - (i - caretstart)
+
+                        Dim newsystr As String = code.Text.Substring(i, rawlen)
+                        code.SelectionStart = i
+                        code.SelectionLength = rawlen
+
+                        code.SelectionColor = Color.Green
+                        code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Regular)
+
+                        Exit For
+
+                    ElseIf word Like """*" Then
+
+                        If iscomment = True Then
+                            iscomment = False
+                        Else
+                            iscomment = True
+                        End If
+
+                        If word Like """*""" Then
+                            iscomment = False
+                        End If
+
+                        code.SelectionColor = Color.IndianRed
+                        code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
+
+                    ElseIf word Like "*""" Then
+
+                        code.SelectionColor = Color.IndianRed
+                        code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
+                        iscomment = False
+
+                    End If
+
+                    If word Like "'*" Then
+
+                        If iscomment = True Then
+                            iscomment = False
+                        Else
+                            iscomment = True
+                        End If
+
+                        If word Like "'*'" Then
+                            iscomment = False
+                        End If
+
+                        code.SelectionColor = Color.IndianRed
+                        code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
+
+
+                    ElseIf word Like "*'" Then
+
+                        code.SelectionColor = Color.IndianRed
+                        code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
+                        iscomment = False
+
+                    End If
+
+                    If iscomment = True Then
+
+                        code.SelectionColor = Color.IndianRed
+                        code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
+
+                    End If
+
+                    If iscomment = False Then
+
+                        Dim h As Integer
+                        For h = 0 To keywords.Length - 1
+
+                            If keywords(h) = word Then
+
+
+                                code.SelectionColor = Color.Blue
+                                code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
+                                Exit For
+
+                            End If
+                        Next
+
+                        Dim w As Integer
+                        For w = 0 To keywords2.Length - 1
+
+                            If keywords2(w) = word Then
+
+
+                                code.SelectionColor = Color.DeepSkyBlue
+                                code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
+                                Exit For
+
+                            End If
+                        Next
+
+                    End If
+
+                    i += word.Length
+
+                Next
+
+            End If
+
+            ' Puts the caret and selection back where the user left them, since the recolouring
+            ' above moved them word by word.
+            code.SelectionStart = truecaretpos
+            code.SelectionLength = truecaretlen
+
+        End If
+
+
+    End Sub
+
+    Private Sub code_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles code.TextChanged
+        ' ParseLine reads characters around the caret, so an empty box is skipped.
+        If code.Text <> "" Then
+            ParseLine()
+        End If
+    End Sub
+
+End Class
