@@ -3,6 +3,15 @@ using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using System.IO;
 
+class Program
+{
+    static void Main(string[] args)
+    {
+        Module1.main();
+    }
+
+}
+
 [StructLayout(LayoutKind.Auto, CharSet = CharSet.Auto)]
 public class Module1
 {

@@ -1,5 +1,14 @@
 using System;
 
+class Program
+{
+    static void Main(string[] args)
+    {
+        Module1.main();
+    }
+
+}
+
 public class Module1
 {
     public static void main()

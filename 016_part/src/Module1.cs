@@ -1,5 +1,14 @@
 using System.Xml.Linq;
 
+class Program
+{
+    static void Main(string[] args)
+    {
+        Module1.main();
+    }
+
+}
+
 [System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Auto, CharSet = System.Runtime.InteropServices.CharSet.Auto)]
 public class Module1
 {

@@ -2,6 +2,15 @@ using System;
 using System.Xml.Linq;
 using System.Xml.XPath;
 
+class Program
+{
+    static void Main(string[] args)
+    {
+        Module1.main();
+    }
+
+}
+
 public class Module1
 {
     public static void main()

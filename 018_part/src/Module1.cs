@@ -1,6 +1,15 @@
 using System;
 using System.Xml.Linq;
 
+class Program
+{
+    static void Main(string[] args)
+    {
+        Module1.main();
+    }
+
+}
+
 public class Module1
 {
     public static void main()
