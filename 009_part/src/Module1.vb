@@ -391,5 +391,68 @@ Partial Module Module1
         ' After CreateType, no further members can be added to Expr.
         NewT.CreateType()
     End Sub
+    ''' <summary>
+    ''' Defines Stmt with a public Token array and a Line, both set by the parameterless constructor
+    ''' to an empty array and 0, as Expr's constructor sets them.
+    ''' </summary>
+    Public Sub Stmt()
+        Dim NewT As System.Reflection.Emit.TypeBuilder = mdl.DefineType("tokenizer.AST.Stmts.Stmt", Reflection.TypeAttributes.Public, GetType(Object))
+        Dim Tokens As System.Reflection.Emit.FieldBuilder = NewT.DefineField("Tokens", asm.GetType("tokenizer.AST.Tokens.Token").MakeArrayType(), Reflection.FieldAttributes.Public)
+        Dim Line As System.Reflection.Emit.FieldBuilder = NewT.DefineField("Line", GetType(Integer), Reflection.FieldAttributes.Public)
+        Dim NewTCnstr0I As System.Reflection.Emit.ConstructorBuilder = NewT.DefineConstructor(Reflection.MethodAttributes.Public, Reflection.CallingConventions.Standard, Type.EmptyTypes)
+        Dim NewTCnstr0ILGen As System.Reflection.Emit.ILGenerator = NewTCnstr0I.GetILGenerator()
+        Dim NewTCnstr0IPar0 As System.Reflection.Emit.ParameterBuilder = NewTCnstr0I.DefineParameter(0, System.Reflection.ParameterAttributes.Retval, "")
+        NewTCnstr0ILGen.MarkSequencePoint(doc4, 7, 1, 7, 100)
+        NewTCnstr0ILGen.Emit(System.Reflection.Emit.OpCodes.Ldarg_0)
+        NewTCnstr0ILGen.Emit(System.Reflection.Emit.OpCodes.Call, GetType(Object).GetConstructor(Type.EmptyTypes))
+        NewTCnstr0ILGen.MarkSequencePoint(doc4, 8, 1, 8, 100)
+        NewTCnstr0ILGen.Emit(System.Reflection.Emit.OpCodes.Ldarg_0)
+        NewTCnstr0ILGen.Emit(System.Reflection.Emit.OpCodes.Ldc_I4, 0)
+        Typ = GetType(Integer)
+        NewTCnstr0ILGen.Emit(System.Reflection.Emit.OpCodes.Conv_U)
+        NewTCnstr0ILGen.Emit(System.Reflection.Emit.OpCodes.Newarr, asm.GetType("tokenizer.AST.Tokens.Token"))
+        NewTCnstr0ILGen.Emit(Reflection.Emit.OpCodes.Stfld, Tokens)
+        NewTCnstr0ILGen.MarkSequencePoint(doc4, 9, 1, 9, 100)
+        NewTCnstr0ILGen.Emit(System.Reflection.Emit.OpCodes.Ldarg_0)
+        NewTCnstr0ILGen.Emit(System.Reflection.Emit.OpCodes.Ldc_I4, 0)
+        Typ = GetType(Integer)
+        NewTCnstr0ILGen.Emit(Reflection.Emit.OpCodes.Stfld, Line)
+        NewTCnstr0ILGen.MarkSequencePoint(doc4, 10, 1, 10, 100)
+        NewTCnstr0ILGen.Emit(System.Reflection.Emit.OpCodes.Ret)
+        NewT.CreateType()
+    End Sub
+    ''' <summary>
+    ''' Defines StmtSet with a public Stmt array, which the parameterless constructor sets to an
+    ''' empty array. Stmt() must have run first.
+    ''' </summary>
+    Public Sub StmtSet()
+        Dim NewT As System.Reflection.Emit.TypeBuilder = mdl.DefineType("tokenizer.AST.Stmts.StmtSet", Reflection.TypeAttributes.Public, GetType(Object))
+        Dim Stmts As System.Reflection.Emit.FieldBuilder = NewT.DefineField("Stmts", asm.GetType("tokenizer.AST.Stmts.Stmt").MakeArrayType(), Reflection.FieldAttributes.Public)
+        Dim NewTCnstr0I As System.Reflection.Emit.ConstructorBuilder = NewT.DefineConstructor(Reflection.MethodAttributes.Public, Reflection.CallingConventions.Standard, Type.EmptyTypes)
+        Dim NewTCnstr0ILGen As System.Reflection.Emit.ILGenerator = NewTCnstr0I.GetILGenerator()
+        Dim NewTCnstr0IPar0 As System.Reflection.Emit.ParameterBuilder = NewTCnstr0I.DefineParameter(0, System.Reflection.ParameterAttributes.Retval, "")
+        NewTCnstr0ILGen.MarkSequencePoint(doc4, 14, 1, 14, 100)
+        NewTCnstr0ILGen.Emit(System.Reflection.Emit.OpCodes.Ldarg_0)
+        NewTCnstr0ILGen.Emit(System.Reflection.Emit.OpCodes.Call, GetType(Object).GetConstructor(Type.EmptyTypes))
+        NewTCnstr0ILGen.MarkSequencePoint(doc4, 15, 1, 15, 100)
+        NewTCnstr0ILGen.Emit(System.Reflection.Emit.OpCodes.Ldarg_0)
+        NewTCnstr0ILGen.Emit(System.Reflection.Emit.OpCodes.Ldc_I4, 0)
+        Typ = GetType(Integer)
+        NewTCnstr0ILGen.Emit(System.Reflection.Emit.OpCodes.Conv_U)
+        NewTCnstr0ILGen.Emit(System.Reflection.Emit.OpCodes.Newarr, asm.GetType("tokenizer.AST.Stmts.Stmt"))
+        NewTCnstr0ILGen.Emit(Reflection.Emit.OpCodes.Stfld, Stmts)
+        NewTCnstr0ILGen.MarkSequencePoint(doc4, 16, 1, 16, 100)
+        NewTCnstr0ILGen.Emit(System.Reflection.Emit.OpCodes.Ret)
+        NewT.CreateType()
+    End Sub
+    ''' <summary>
+    ''' Defines a public type with no members of its own, in the TryStmt form: the TypeBuilder
+    ''' supplies a default constructor that chains to the parameterless one of the base, which
+    ''' must already be in asm.
+    ''' </summary>
+    Public Sub EmptyType(ByVal name As String, ByVal baseName As String)
+        Dim tb = mdl.DefineType(name, System.Reflection.TypeAttributes.Public, asm.GetType(baseName))
+        tb.CreateType()
+    End Sub
 
 End Module
