@@ -1,4 +1,3 @@
-using dnu;
 using tokenizer.AST;
 using System;
 using System.Diagnostics;
