@@ -22,9 +22,10 @@ case $part in
     [[ $1 = /* ]] || set -- "$here/$1" ;;
   005)
     # The editor: Build starts welvera.NET_Compiler.exe from this folder, the VB Editor's Build
-    # runs stubs/vbnc from PATH, and MONO_IOMAP lets paths typed with backslashes work.
+    # runs stubs/vbnc from PATH, MONO_IOMAP lets paths typed with backslashes work, and fonts.conf
+    # gives "Lucida Console" a fixed-width font.
     cp "$root/stubs/welvera.NET_Compiler/bin/Debug/net48/welvera.NET_Compiler.exe" .
-    export PATH=$root/stubs:$PATH MONO_IOMAP=all
+    export PATH=$root/stubs:$PATH MONO_IOMAP=all FONTCONFIG_FILE=$root/005_welveraNETEditor/src/fonts.conf
     gui=1 ;;
   006|008) mkdir -p 'D:\Code\misanix\' ;;
   007|015) mkdir -p 'D:\Code\iconnet\' ;;

@@ -124,8 +124,14 @@ Public Class Form1
         ' Tracks whether a quote opened on this line is still open. It starts False on every call,
         ' so a string never carries over to the next line.
         Dim cont As Boolean = False
+        ' Mono's RichTextBox keeps no colour or font set at an empty caret, so the line is inserted
+        ' first and each piece is selected in turn: what is set below applies to it.
+        Dim lineStart As Integer = code.SelectionStart
+        Dim at As Integer = lineStart
+        code.SelectedText = line
         For i As Integer = 0 To substrings.Length - 1
             Dim substring As String = substrings(i)
+            code.Select(at, substring.Length)
             code.SelectionColor = Color.Black
             code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Regular)
             ' Writes everything from the first "//" of the line in green and stops. The tokens
@@ -134,9 +140,9 @@ Public Class Form1
                 Dim start As Integer = line.IndexOf("//")
                 If start = 0 Or start > 0 Then
                     Dim rest As String = line.Substring(start, line.Length - start)
+                    code.Select(lineStart + start, rest.Length)
                     code.SelectionColor = Color.Green
                     code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Regular)
-                    code.SelectedText = rest
                 End If
                 Exit For
             End If
@@ -196,8 +202,9 @@ Public Class Form1
                     End If
                 Next
             End If
-            code.SelectedText = substring
+            at += substring.Length
         Next
+        code.Select(lineStart + line.Length, 0)
         ' No line break goes after the last line, so reloading does not add a trailing newline.
         If Not ending Then
             code.SelectedText = vbLf
@@ -412,8 +419,7 @@ Public Class Form1
         Dim type As String = ""
         For Each line In lines
             If line Like "assembly *" Then
-                Dim [file] As New LinqXmlData.FileUtils
-                Dim args As String() = [file].StringParser(line, " ")
+                Dim args As String() = StringParserArrDs(line, {" "})
                 If args.Length = 2 Then
                     namem = args(1)
                     type = "exe"

@@ -1,7 +1,6 @@
 Imports System.Drawing.Printing
 Imports System.ComponentModel
 Imports Microsoft.Win32
-Imports LinqXmlData
 Imports System.Text.RegularExpressions
 Imports System.IO
 Imports System.Xml
@@ -145,8 +144,7 @@ Public Class Form2
     End Sub
 
     Private Sub RunToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RunToolStripMenuItem.Click
-        Dim stringutils As New FileUtils
-        Dim blah() As String = stringutils.StringParser(address.Text, ".")
+        Dim blah() As String = StringParserArrDs(address.Text, {"."})
         Process.Start(blah(0) & ".exe")
     End Sub
 
@@ -247,8 +245,7 @@ Public Class Form2
         ' Saves first so the file on disk matches the editor before building.
         SaveCode()
 
-        Dim stringutils As New FileUtils
-        Dim blah() As String = stringutils.StringParser(address.Text, ".")
+        Dim blah() As String = StringParserArrDs(address.Text, {"."})
 
         ' Build_VB adds ".exe" to this base name, and Run starts the same split's first piece plus
         ' ".exe". Both must build the name the same way or Run starts a different file.
@@ -267,9 +264,16 @@ Public Class Form2
 
         Dim iscomment As Boolean = False
 
+        ' Mono's RichTextBox keeps no colour or font set at an empty caret, so the line is inserted
+        ' first and each segment is selected in turn: what is set below applies to it.
+        Dim lineStart As Integer = code.SelectionStart
+        Dim at As Integer = lineStart
+        code.SelectedText = line
+
         Dim i As Integer
         For i = 0 To Result.Length - 1
             Dim segment As String = Result(i)
+            code.Select(at, segment.Length)
 
             code.SelectionColor = Color.Black
             code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Regular)
@@ -283,10 +287,9 @@ Public Class Form2
 
                     Dim newsystr As String = line.Substring(endingindex, line.Length - endingindex)
 
+                    code.Select(lineStart + endingindex, newsystr.Length)
                     code.SelectionColor = Color.Green
                     code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Regular)
-
-                    code.SelectedText = newsystr
 
                 End If
                 Exit For
@@ -375,10 +378,11 @@ Public Class Form2
 
             End If
 
-            code.SelectedText = segment
+            at += segment.Length
 
 
         Next
+        code.Select(lineStart + line.Length, 0)
 
 
         ' Chr(10) goes after every line but the last, so the rebuilt text has as many lines as the
