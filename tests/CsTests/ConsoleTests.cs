@@ -30,7 +30,8 @@ public class ConsoleTests
     {
         string written = Path.Combine(Programs.Out("002"), @"C:\Users\jdoe\Desktop\test.txt");
         File.Delete(written);
-        Assert.Contains("Hello World of Winforms", Programs.Start("", "002"));
+        string output = Programs.Start("", "002");
+        Assert.True(output.Contains("Hello World of Winforms"), output);
         Assert.Equal("Hello World of Winforms", File.ReadAllText(written));
     }
 
