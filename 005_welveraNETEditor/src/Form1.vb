@@ -112,8 +112,8 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Appends one line at the caret of the cleared box. The colour and font set before each
-    ''' SelectedText write apply to the text it inserts.
+    ''' Appends one line at the caret of the cleared box, then selects each piece of it in turn:
+    ''' the colour and font set while a piece is selected apply to it.
     ''' </summary>
     Public Sub ParseAll(ByVal line As String, ByVal endingb As Boolean)
         ' The capture group makes Split keep each delimiter as its own element, so the parts join
@@ -134,8 +134,8 @@ Public Class Form1
             code.Select(at, substring.Length)
             code.SelectionColor = Color.Black
             code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Regular)
-            ' Writes everything from the first "//" of the line in green and stops. The tokens
-            ' after it are not written one by one.
+            ' Colours everything from the first "//" of the line green and stops. The tokens
+            ' after it are not coloured one by one.
             If substring = "//" OrElse substring.StartsWith("//") Then
                 Dim start As Integer = line.IndexOf("//")
                 If start = 0 Or start > 0 Then
