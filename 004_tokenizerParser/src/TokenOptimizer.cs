@@ -51,7 +51,6 @@ public class TokenOptimizer
     string val = tok.Value;
     Type cls;
     Token ret;
-    int intVal;
     long longVal;
 
     if (val.StartsWith("//"))
@@ -81,10 +80,8 @@ public class TokenOptimizer
       ret = new StringLiteral();
     else if (val.Length == 3 && val[0] == '\'' && val[2] == '\'')
       ret = new CharLiteral();
-    else if (Regex.IsMatch(val, "^-?[0-9]+$") && int.TryParse(val, NumberStyles.AllowLeadingSign, CultureInfo.InvariantCulture, out intVal))
-      ret = new IntLiteral { NumVal = intVal };
     else if (Regex.IsMatch(val, "^-?[0-9]+$") && long.TryParse(val, NumberStyles.AllowLeadingSign, CultureInfo.InvariantCulture, out longVal))
-      ret = new LongLiteral { NumVal = longVal };
+      ret = longVal >= int.MinValue && longVal <= int.MaxValue ? (Token)new IntLiteral { NumVal = (int)longVal } : new LongLiteral { NumVal = longVal };
     else if (Regex.IsMatch(val, "^-?[0-9]+\\.[0-9]+$"))
       ret = new DoubleLiteral { NumVal = double.Parse(val, CultureInfo.InvariantCulture) };
     else
