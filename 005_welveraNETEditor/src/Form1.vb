@@ -125,10 +125,13 @@ Public Class Form1
         ' so a string never carries over to the next line.
         Dim cont As Boolean = False
         ' Mono's RichTextBox keeps no colour or font set at an empty caret, so the line is inserted
-        ' first and each piece is selected in turn: what is set below applies to it.
+        ' first and each piece is selected in turn: what is set below applies to it. The line break
+        ' goes in with the line, as one added after the colouring would leave empty runs behind it
+        ' (see ParseLine). No line break goes after the last line, so reloading does not add a
+        ' trailing newline.
         Dim lineStart As Integer = code.SelectionStart
         Dim at As Integer = lineStart
-        code.SelectedText = line
+        code.SelectedText = If(ending, line, line & vbLf)
         For i As Integer = 0 To substrings.Length - 1
             Dim substring As String = substrings(i)
             code.Select(at, substring.Length)
@@ -205,9 +208,9 @@ Public Class Form1
             at += substring.Length
         Next
         code.Select(lineStart + line.Length, 0)
-        ' No line break goes after the last line, so reloading does not add a trailing newline.
+        ' The caret goes past the line break that went in with the line.
         If Not ending Then
-            code.SelectedText = vbLf
+            code.Select(lineStart + line.Length + 1, 0)
         End If
     End Sub
 
@@ -270,6 +273,19 @@ Public Class Form1
     ''' Recolours only the line holding the caret, each time the text changes.
     ''' </summary>
     Public Sub ParseLine()
+        ' Under Mono, a colour set up to the end of the last line, or at the caret there, leaves
+        ' empty runs at that end, and Return moves them behind the new line break. A click past the
+        ' end of that line then puts the caret behind the break, and what is typed lands on the
+        ' next line. So right after a line break, the break is selected and put back, which drops
+        ' those runs.
+        If doparse = True And code.SelectionStart > 0 AndAlso code.Text(code.SelectionStart - 1) = vbLf Then
+            Dim at As Integer = code.SelectionStart
+            doparse = False
+            code.Select(at - 1, 1)
+            code.SelectedText = vbLf
+            doparse = True
+            code.Select(at, 0)
+        End If
         ' With highlighting off, the colour at the caret is reset so typed text does not take the
         ' colour of the token next to it.
         If high = False Then

@@ -265,10 +265,16 @@ Public Class Form2
         Dim iscomment As Boolean = False
 
         ' Mono's RichTextBox keeps no colour or font set at an empty caret, so the line is inserted
-        ' first and each segment is selected in turn: what is set below applies to it.
+        ' first and each segment is selected in turn: what is set below applies to it. Chr(10)
+        ' goes in with every line but the last, so the rebuilt text has as many lines as the split
+        ' gave; one added after the colouring would leave empty runs behind it (see ParseLine).
         Dim lineStart As Integer = code.SelectionStart
         Dim at As Integer = lineStart
-        code.SelectedText = line
+        If segmentendb = False Then
+            code.SelectedText = line & Chr(10)
+        Else
+            code.SelectedText = line
+        End If
 
         Dim i As Integer
         For i = 0 To Result.Length - 1
@@ -385,10 +391,9 @@ Public Class Form2
         code.Select(lineStart + line.Length, 0)
 
 
-        ' Chr(10) goes after every line but the last, so the rebuilt text has as many lines as the
-        ' split gave.
+        ' The caret goes past the Chr(10) that went in with the line.
         If segmentendb = False Then
-            code.SelectedText = Chr(10)
+            code.Select(lineStart + line.Length + 1, 0)
         End If
 
 
@@ -471,6 +476,22 @@ Public Class Form2
     End Function
 
     Sub ParseLine()
+
+        ' Under Mono, a colour set up to the end of the last line, or at the caret there, leaves
+        ' empty runs at that end, and Return moves them behind the new line break. A click past the
+        ' end of that line then puts the caret behind the break, and what is typed lands on the
+        ' next line. So right after a line break, the break is selected and put back, which drops
+        ' those runs.
+        If doparse = True And code.SelectionStart > 0 AndAlso code.Text.Chars(code.SelectionStart - 1) = Chr(10) Then
+
+            Dim caretpos As Integer = code.SelectionStart
+            doparse = False
+            code.Select(caretpos - 1, 1)
+            code.SelectedText = Chr(10)
+            doparse = True
+            code.Select(caretpos, 0)
+
+        End If
 
         ' With highlighting off, text typed after this point is black.
         If high = False Then

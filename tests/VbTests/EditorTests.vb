@@ -82,15 +82,59 @@ Public Class EditorTests
         Assert.Equal("Module M", File.ReadAllText(Path.Combine(dir, "vb", "sub", "b.vb")))
     End Sub
 
+    ''' <summary>
+    ''' Hands a window message to the box's own handler, as a key press or a mouse click does.
+    ''' </summary>
+    Private Shared Sub Send(ByVal box As RichTextBox, ByVal msg As Integer, ByVal wParam As Integer, ByVal lParam As Integer)
+        GetType(TextBoxBase).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+            Invoke(box, {Message.Create(box.Handle, msg, New IntPtr(wParam), New IntPtr(lParam))})
+    End Sub
+
+    ''' <summary>
+    ''' Types the text key by key; vbCr is Return.
+    ''' </summary>
+    Private Shared Sub TypeKeys(ByVal box As RichTextBox, ByVal text As String)
+        For Each c As Char In text
+            Send(box, &H102, AscW(c), 0)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Clicks to the right of the end of the line that holds the character at index.
+    ''' </summary>
+    Private Shared Sub ClickPastLineEnd(ByVal box As RichTextBox, ByVal index As Integer)
+        Dim point As Integer = ((box.GetPositionFromCharIndex(index).Y + 4) << 16) Or (box.Width - 20)
+        Send(box, &H201, 1, point)
+        Send(box, &H202, 0, point)
+    End Sub
+
+    ''' <summary>
+    ''' Types three lines into an editor's box, then at the end of the first line, then, after
+    ''' Refresh has rebuilt the text, on a new line after the second, and checks the text and the
+    ''' colour of the keyword typed there.
+    ''' </summary>
+    Private Shared Sub TypeInTheMiddle(ByVal editor As Form, ByVal box As RichTextBox, ByVal off As ToolStripMenuItem,
+                                       ByVal refresh As ToolStripMenuItem, ByVal keyword As String, ByVal highlight As Boolean)
+        editor.Show()
+        If Not highlight Then off.PerformClick()
+        TypeKeys(box, "first line" & vbCr & "    second" & vbCr & "third")
+        ClickPastLineEnd(box, 0)
+        TypeKeys(box, "QRS")
+        refresh.PerformClick()
+        ClickPastLineEnd(box, 15)
+        TypeKeys(box, vbCr & keyword & " y")
+        Assert.Equal("first lineQRS" & vbLf & "    second" & vbLf & keyword & " y" & vbLf & "third", box.Text)
+        Assert.Equal(If(highlight, Color.Blue, Color.Black).ToArgb(), ColourAt(box, 25, keyword.Length))
+    End Sub
+
     <Fact>
     Public Sub TypingColoursTheLineOnlyWhileHighlightIsOn()
-        Dim form As New Form1()
-        form.OffToolStripMenuItem.PerformClick()
-        form.code.SelectedText = "class"
-        Assert.Equal(Color.Black.ToArgb(), ColourAt(form.code, 0, 5))
-        form.OnToolStripMenuItem.PerformClick()
-        form.code.SelectedText = " x"
-        Assert.Equal(Color.Blue.ToArgb(), ColourAt(form.code, 0, 5))
+        For Each highlight As Boolean In {False, True}
+            Dim form As New Form1()
+            TypeInTheMiddle(form, form.code, form.OffToolStripMenuItem, form.RefreshToolStripMenuItem, "class", highlight)
+            Dim vb As New Form2()
+            TypeInTheMiddle(vb, vb.code, vb.OffToolStripMenuItem, vb.RefreshToolStripMenuItem, "Dim", highlight)
+        Next
     End Sub
 
     <Fact>
