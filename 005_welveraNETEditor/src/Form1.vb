@@ -131,7 +131,8 @@ Public Class Form1
         ' trailing newline.
         Dim lineStart As Integer = code.SelectionStart
         Dim at As Integer = lineStart
-        code.SelectedText = If(ending, line, line & vbLf)
+        Dim inserted As String = If(ending, line, line & vbLf)
+        code.SelectedText = inserted
         For i As Integer = 0 To substrings.Length - 1
             Dim substring As String = substrings(i)
             code.Select(at, substring.Length)
@@ -207,11 +208,7 @@ Public Class Form1
             End If
             at += substring.Length
         Next
-        code.Select(lineStart + line.Length, 0)
-        ' The caret goes past the line break that went in with the line.
-        If Not ending Then
-            code.Select(lineStart + line.Length + 1, 0)
-        End If
+        code.Select(lineStart + inserted.Length, 0)
     End Sub
 
     ''' <summary>

@@ -270,11 +270,11 @@ Public Class Form2
         ' gave; one added after the colouring would leave empty runs behind it (see ParseLine).
         Dim lineStart As Integer = code.SelectionStart
         Dim at As Integer = lineStart
+        Dim inserted As String = line
         If segmentendb = False Then
-            code.SelectedText = line & Chr(10)
-        Else
-            code.SelectedText = line
+            inserted = line & Chr(10)
         End If
+        code.SelectedText = inserted
 
         Dim i As Integer
         For i = 0 To Result.Length - 1
@@ -388,13 +388,7 @@ Public Class Form2
 
 
         Next
-        code.Select(lineStart + line.Length, 0)
-
-
-        ' The caret goes past the Chr(10) that went in with the line.
-        If segmentendb = False Then
-            code.Select(lineStart + line.Length + 1, 0)
-        End If
+        code.Select(lineStart + inserted.Length, 0)
 
 
     End Sub
