@@ -15,6 +15,9 @@ mkdir -p "$root/out/$part"
 cd "$root/out/$part"
 exe=$(echo "$root/${part}"_*/src/bin/Debug/net48/*.exe)
 gui=
+# 002, and what 011 and 013 write, put a file on the user's Desktop: under Mono that is
+# XDG_DESKTOP_DIR, here out/NNN/Desktop.
+case $part in 002|011|013) mkdir -p Desktop; export XDG_DESKTOP_DIR=$PWD/Desktop ;; esac
 case $part in
   002) gui=1 ;;
   004)

@@ -22,7 +22,7 @@ public class Module1
 		textbox.Text = "Hello World of Winforms";
 		string hello = textbox.Text;
 		Console.WriteLine(hello);
-		File.WriteAllText(@"C:\Users\jdoe\Desktop\test.txt", hello);
+		File.WriteAllText(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Desktop), "test.txt"), hello);
 		// Keeps the console open until a key is pressed.
 		Console.ReadKey();
 	}

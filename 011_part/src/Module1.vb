@@ -37,7 +37,10 @@ Module Module1
         ilGenerator.Emit(OpCodes.Ldloc, 1)
         ilGenerator.Emit(OpCodes.Call, GetType(System.Console).GetMethod("WriteLine", New Type() {GetType(String)}))
         ' WriteAllText takes path then contents, so the path is pushed first.
-        ilGenerator.Emit(OpCodes.Ldstr, "C:\Users\jdoe\Desktop\test.txt")
+        ilGenerator.Emit(OpCodes.Ldc_I4, CInt(Environment.SpecialFolder.Desktop))
+        ilGenerator.Emit(OpCodes.Call, GetType(Environment).GetMethod("GetFolderPath", New Type() {GetType(Environment.SpecialFolder)}))
+        ilGenerator.Emit(OpCodes.Ldstr, "test.txt")
+        ilGenerator.Emit(OpCodes.Call, GetType(System.IO.Path).GetMethod("Combine", New Type() {GetType(String), GetType(String)}))
         ilGenerator.Emit(OpCodes.Ldloc, 1)
         ilGenerator.Emit(OpCodes.Call, GetType(System.IO.File).GetMethod("WriteAllText", New Type() {GetType(String), GetType(String)}))
         ilGenerator.Emit(OpCodes.Call, GetType(System.Console).GetMethod("ReadKey", Type.EmptyTypes))

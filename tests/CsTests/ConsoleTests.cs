@@ -28,7 +28,7 @@ public class ConsoleTests
     [Fact]
     public void RichTextBox002PrintsAndWritesHello()
     {
-        string written = Path.Combine(Programs.Out("002"), @"C:\Users\jdoe\Desktop\test.txt");
+        string written = Path.Combine(Programs.Out("002"), "Desktop", "test.txt");
         File.Delete(written);
         string output = Programs.Start("", "002");
         Assert.True(output.Contains("Hello World of Winforms"), output);

@@ -44,7 +44,7 @@ Public Class GeneratorTests
     <Fact>
     Public Sub Virtrtb011WritesAnExePrintingAndWritingHello()
         Generate("011", "virtrtb.exe")
-        Dim written As String = Path.Combine(Out("011"), "C:\Users\jdoe\Desktop\test.txt")
+        Dim written As String = Path.Combine(Out("011"), "Desktop", "test.txt")
         File.Delete(written)
         Assert.Contains("Hello World of Winforms", Start("", "011", "virtrtb.exe"))
         Assert.Equal("Hello World of Winforms", File.ReadAllText(written))
@@ -61,7 +61,7 @@ Public Class GeneratorTests
     <Fact>
     Public Sub Xmlmake013WritesAnExeMakingXmlmakeXml()
         Generate("013", "xmlmake.exe")
-        Dim written As String = Path.Combine(Out("013"), "C:\Users\Developer\Desktop\xmlmake.xml")
+        Dim written As String = Path.Combine(Out("013"), "Desktop", "xmlmake.xml")
         File.Delete(written)
         Dim tree As String = Lines("<Root>", "  <child id=""1"">Hello Xml</child>", "  <child id=""2"">Hello welvera.NET</child>", "</Root>")
         Assert.Contains(Lines(tree, "The first child has the value: Hello Xml", "The second child has the value: Hello welvera.NET"),
