@@ -83,5 +83,12 @@ Public Class GeneratorTests
         Assert.Contains(Lines("<Root>", "  <Record>", "    <Value id=""1"">A Value</Value>", "  </Record>",
                               "  <Counter>", "    <Count>1</Count>", "  </Counter>", "</Root>"),
                         Start("", "015", "XMLProg.exe"))
+        ' Stloc and Ldloc take a two-byte index: a four-byte one leaves two nops behind each.
+        Dim psi As New ProcessStartInfo("monodis", """" & Directory.GetFiles(Out("015"), "XMLProg.exe", SearchOption.AllDirectories)(0) & """")
+        psi.UseShellExecute = False
+        psi.RedirectStandardOutput = True
+        Using p As Process = Process.Start(psi)
+            Assert.DoesNotContain(" nop", p.StandardOutput.ReadToEnd())
+        End Using
     End Sub
 End Class
