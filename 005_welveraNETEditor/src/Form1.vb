@@ -52,7 +52,8 @@ Public Class Form1
             End If
             doparse = True
         Catch ex As Exception
-            MsgBox(ex)
+            MsgBox(ex.Message)
+            doparse = True
         End Try
         ' The window title shows the part of the path after the last backslash.
         Dim line1 = StringParserArrDs(address.Text, {"\"})
@@ -65,16 +66,16 @@ Public Class Form1
 
     ''' <summary>
     ''' Creates the parent folder when the file does not exist yet, then writes plain text. Any
-    ''' failure shows one generic message.
+    ''' failure shows one generic message and returns False.
     ''' </summary>
-    Private Sub SaveCode()
+    Private Function SaveCode() As Boolean
         Dim address1 As String = address.Text
         Try
             If My.Computer.FileSystem.FileExists(address1) = False Then
                 Dim path As String
                 Dim i, last, ending As Integer
                 ' Finds the index of the last backslash. For "C:\src\a.il" this is 6, so the path
-                ' below becomes "C:\src\", backslash included.
+                ' below becomes "C:\src\", backslash included. A bare name has no folder to make.
                 last = address1.Length - 1
                 i = -1
                 While i <> last
@@ -92,22 +93,24 @@ Public Class Form1
                         Exit While
                     End If
                 End While
-                If My.Computer.FileSystem.DirectoryExists(path) = False Then
+                If address1.Contains("\") And My.Computer.FileSystem.DirectoryExists(path) = False Then
                     My.Computer.FileSystem.CreateDirectory(path)
                 End If
             End If
             code.SaveFile(address.Text, RichTextBoxStreamType.PlainText)
+            Return True
         Catch ex As Exception
             MsgBox("Error Saving File")
+            Return False
         End Try
-    End Sub
+    End Function
 
     ''' <summary>
-    ''' Saves first so the compiler reads the text as shown. The path is quoted so spaces survive as
-    ''' one argument.
+    ''' Saves first so the compiler reads the text as shown; nothing is compiled when the save
+    ''' fails. The path is quoted so spaces survive as one argument.
     ''' </summary>
     Public Sub Compile()
-        SaveCode()
+        If Not SaveCode() Then Exit Sub
         System.Diagnostics.Process.Start("welvera.NET_Compiler.exe", """" + address.Text + """")
     End Sub
 
@@ -138,10 +141,10 @@ Public Class Form1
             code.Select(at, substring.Length)
             code.SelectionColor = Color.Black
             code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Regular)
-            ' Colours everything from the first "//" of the line green and stops. The tokens
-            ' after it are not coloured one by one.
+            ' Colours everything from this "//" token to the end of the line green and stops. The
+            ' tokens after it are not coloured one by one.
             If substring = "//" OrElse substring.StartsWith("//") Then
-                Dim start As Integer = line.IndexOf("//")
+                Dim start As Integer = at - lineStart
                 If start = 0 Or start > 0 Then
                     Dim rest As String = line.Substring(start, line.Length - start)
                     code.Select(lineStart + start, rest.Length)
@@ -426,8 +429,15 @@ Public Class Form1
     ''' </summary>
     Private Sub RunToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RunToolStripMenuItem.Click
         Dim rich As New RichTextBox
-        rich.LoadFile(address.Text, RichTextBoxStreamType.PlainText)
+        Try
+            rich.LoadFile(address.Text, RichTextBoxStreamType.PlainText)
+        Catch ex As Exception
+            rich.Dispose()
+            MsgBox(ex.Message)
+            Exit Sub
+        End Try
         Dim lines As String() = rich.Text.Split(vbLf)
+        rich.Dispose()
         Dim namem As String = ""
         Dim type As String = ""
         For Each line In lines
@@ -465,8 +475,14 @@ Public Class Form1
                     Exit While
                 End If
             End While
-            ' The output is expected in the folder of the source file.
-            System.Diagnostics.Process.Start(path + "\" + namem + "." + type)
+            ' The output is expected in the folder of the source file, the current folder for a
+            ' bare name.
+            If Not s.Contains("\") Then path = "."
+            Try
+                System.Diagnostics.Process.Start(path + "\" + namem + "." + type)
+            Catch ex As Exception
+                MsgBox(ex.Message)
+            End Try
         Else
             MsgBox("The output is a class library which cannot be executed separately!!")
         End If

@@ -86,8 +86,8 @@ Public Class Form2
 
         Dim comp_result As CodeDom.Compiler.CompilerResults = VbProvider.CompileAssemblyFromSource(comp_params, x)
 
-        ' Outputs
-        If comp_result.Errors.Count > 0 Then
+        ' Outputs. Warnings alone still give Success; with errors, they are listed too.
+        If comp_result.Errors.HasErrors Then
             TextBox1.ForeColor = Color.Red
             For Each err As CodeDom.Compiler.CompilerError In comp_result.Errors
                 ' Each error gets its line number, error number and message, followed by a blank
@@ -144,8 +144,12 @@ Public Class Form2
     End Sub
 
     Private Sub RunToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RunToolStripMenuItem.Click
-        Dim blah() As String = StringParserArrDs(address.Text, {"."})
-        Process.Start(blah(0) & ".exe")
+        Try
+            Dim blah() As String = StringParserArrDs(address.Text, {"."})
+            Process.Start(blah(0) & ".exe")
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
     End Sub
 
     Private Sub OnToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OnToolStripMenuItem.Click
@@ -191,7 +195,8 @@ Public Class Form2
 
             doparse = True
         Catch ex As Exception
-            MsgBox(ex)
+            MsgBox(ex.Message)
+            doparse = True
         End Try
 
         Dim o() As String = StringParserArrDs(address.Text, New String() _
@@ -201,7 +206,7 @@ Public Class Form2
         Me.Text = "Visual Basic.NET Editor" & " - " & o(UBound(o))
     End Sub
 
-    Private Sub SaveCode()
+    Private Function SaveCode() As Boolean
 
         Dim o As String = address.Text
         Try
@@ -219,21 +224,23 @@ Public Class Form2
                 Dim ASS As String = ""
                 Dim TH As Integer
                 ' Copies up to and including that backslash. "C:\src\app\m.vb" gives
-                ' "C:\src\app\".
+                ' "C:\src\app\". A bare name has no folder to make.
                 For TH = 0 To thing
                     ASS = ASS & o(TH)
                 Next
 
-                If Not My.Computer.FileSystem.DirectoryExists(ASS) Then
+                If o.Contains("\") AndAlso Not My.Computer.FileSystem.DirectoryExists(ASS) Then
                     My.Computer.FileSystem.CreateDirectory(ASS)
                 End If
             End If
             code.SaveFile(address.Text, RichTextBoxStreamType.PlainText)
+            Return True
         Catch ex As Exception
             MsgBox("Error Saving File")
+            Return False
         End Try
 
-    End Sub
+    End Function
 
     '  Routine for:
     '      Saving
@@ -242,8 +249,9 @@ Public Class Form2
     '  vb.NET only
     Public Sub Compile()
 
-        ' Saves first so the file on disk matches the editor before building.
-        SaveCode()
+        ' Saves first so the file on disk matches the editor before building; a failed save
+        ' builds nothing.
+        If Not SaveCode() Then Exit Sub
 
         Dim blah() As String = StringParserArrDs(address.Text, {"."})
 
@@ -285,10 +293,10 @@ Public Class Form2
             code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Regular)
 
 
-            ' The green text runs from the first apostrophe in the line to its end and already
-            ' holds every later segment, so the loop stops here.
+            ' The green text runs from this apostrophe to the end of the line and already holds
+            ' every later segment, so the loop stops here.
             If segment = "'" OrElse segment.StartsWith("'") Then
-                Dim endingindex As Integer = line.IndexOf("'")
+                Dim endingindex As Integer = at - lineStart
                 If endingindex = 0 Or endingindex > 0 Then
 
                     Dim newsystr As String = line.Substring(endingindex, line.Length - endingindex)

@@ -40,6 +40,24 @@ Public Class EditorTests
     End Function
 
     ''' <summary>
+    ''' Runs the action and closes each message box it shows; returns how many it showed.
+    ''' </summary>
+    Private Shared Function MessageBoxes(ByVal action As Action) As Integer
+        Dim shown As Integer = 0
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+                                           shown += 1
+                                           box.Close()
+                                       Next
+                                   End Sub
+            timer.Start()
+            action()
+        End Using
+        Return shown
+    End Function
+
+    ''' <summary>
     ''' Builds name.vb, holding source, with Form2's Build; the exe lands beside it.
     ''' </summary>
     Private Function BuildVb(ByVal name As String, ByVal source As String) As Form2
@@ -52,7 +70,7 @@ Public Class EditorTests
 
     <Fact>
     Public Sub OpenColoursKeywordsTypesStringsAndComments()
-        File.WriteAllText(Path.Combine(dir, "a.wl"), "var s as string = ""hi"" // note" & vbLf & "end method")
+        File.WriteAllText(Path.Combine(dir, "a.wl"), "var s as string = ""hi"" // note" & vbLf & "end method" & vbLf & "x = ""a//b"" // c")
         Dim form As New Form1()
         form.address.Text = Typed("none.wl")
         Assert.False(form.OpenToolStripMenuItem.Enabled)
@@ -66,6 +84,8 @@ Public Class EditorTests
         Assert.Equal(Color.IndianRed.ToArgb(), ColourAt(form.code, 18, 4))
         Assert.Equal(Color.Green.ToArgb(), ColourAt(form.code, 23, 7))
         Assert.Equal(Color.Blue.ToArgb(), ColourAt(form.code, 31, 3))
+        Assert.Equal(Color.IndianRed.ToArgb(), ColourAt(form.code, 50, 2))
+        Assert.Equal(Color.Green.ToArgb(), ColourAt(form.code, 53, 4))
     End Sub
 
     <Fact>
@@ -80,6 +100,23 @@ Public Class EditorTests
         vb.code.Text = "Module M"
         vb.SaveToolStripMenuItem.PerformClick()
         Assert.Equal("Module M", File.ReadAllText(Path.Combine(dir, "vb", "sub", "b.vb")))
+    End Sub
+
+    <Fact>
+    Public Sub OpenOfAFileGoneSinceSaysSoAndTypingIsColouredAgain()
+        File.WriteAllText(Path.Combine(dir, "gone.wl"), "x")
+        Dim form As New Form1()
+        form.address.Text = Typed("gone.wl")
+        Dim vb As New Form2()
+        vb.address.Text = Typed("gone.wl")
+        File.Delete(Path.Combine(dir, "gone.wl"))
+        For Each editor In {New With {.Form = CType(form, Form), .Open = form.OpenToolStripMenuItem, .Code = form.code, .Keyword = "class"},
+                            New With {.Form = CType(vb, Form), .Open = vb.OpenToolStripMenuItem, .Code = vb.code, .Keyword = "Dim"}}
+            editor.Form.Show()
+            Assert.Equal(1, MessageBoxes(Sub() editor.Open.PerformClick()))
+            TypeKeys(editor.Code, editor.Keyword & " x")
+            Assert.Equal(Color.Blue.ToArgb(), ColourAt(editor.Code, 0, editor.Keyword.Length))
+        Next
     End Sub
 
     ''' <summary>
@@ -178,8 +215,21 @@ Public Class EditorTests
     End Sub
 
     <Fact>
+    Public Sub RunSaysSoWhenThereIsNothingToStart()
+        Dim form As New Form1()
+        form.address.Text = Typed("none.wl")
+        Assert.Equal(1, MessageBoxes(Sub() form.RunToolStripMenuItem.PerformClick()))
+        File.WriteAllText(Path.Combine(dir, "n.wl"), "assembly n exe")
+        form.address.Text = Typed("n.wl")
+        Assert.Equal(1, MessageBoxes(Sub() form.RunToolStripMenuItem.PerformClick()))
+        Dim vb As New Form2()
+        vb.address.Text = Typed("n.vb")
+        Assert.Equal(1, MessageBoxes(Sub() vb.RunToolStripMenuItem.PerformClick()))
+    End Sub
+
+    <Fact>
     Public Sub VbEditorOpenColoursVbKeywordsAndApostropheComments()
-        File.WriteAllText(Path.Combine(dir, "v.vb"), "Dim s As String ' note")
+        File.WriteAllText(Path.Combine(dir, "v.vb"), "Dim s As String ' note" & vbLf & "s = ""it's"" ' c")
         Dim vb As New Form2()
         vb.address.Text = Typed("v.vb")
         vb.OpenToolStripMenuItem.PerformClick()
@@ -188,6 +238,8 @@ Public Class EditorTests
         Assert.Equal(Color.Black.ToArgb(), ColourAt(vb.code, 4, 1))
         Assert.Equal(Color.DeepSkyBlue.ToArgb(), ColourAt(vb.code, 9, 6))
         Assert.Equal(Color.Green.ToArgb(), ColourAt(vb.code, 16, 6))
+        Assert.Equal(Color.IndianRed.ToArgb(), ColourAt(vb.code, 31, 2))
+        Assert.Equal(Color.Green.ToArgb(), ColourAt(vb.code, 34, 3))
     End Sub
 
     <Fact>
