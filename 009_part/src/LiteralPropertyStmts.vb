@@ -9,19 +9,15 @@ Partial Module Module1
     ''' then already defined in mdl.
     ''' </summary>
     Public Sub LiteralStmt()
-        'start class
         Dim tpb As TypeBuilder = mdl.DefineType("tokenizer.AST.Stmts.LiteralStmt", TypeAttributes.Public, asm.GetType("tokenizer.AST.Stmts.Stmt"))
-        'implement data structure
         Dim fgo, m_name As FieldBuilder
         fgo = tpb.DefineField("RExp", asm.GetType("tokenizer.AST.Exprs.Expr"), FieldAttributes.Public)
         m_name = tpb.DefineField("LitName", asm.GetType("tokenizer.AST.Tokens.Ident"), FieldAttributes.Public)
-        'implement .ctor
         Dim mtb As ConstructorBuilder = tpb.DefineConstructor(MethodAttributes.Public, CallingConventions.Standard, Type.EmptyTypes)
         Dim ilgen As ILGenerator = mtb.GetILGenerator
         Dim param As ParameterBuilder = mtb.DefineParameter(0, ParameterAttributes.Retval, "")
 
 
-        'implement initialization code in ctor
         ilgen.MarkSequencePoint(doc38, 65, 1, 65, 100)
         ' The base constructor must run before any field is stored. Each later Ldarg_0 puts this
         ' under the value that Stfld consumes.
@@ -49,12 +45,10 @@ Partial Module Module1
         ilgen.Emit(OpCodes.Newobj, asm.GetType("tokenizer.AST.Exprs.Expr").GetConstructor(Type.EmptyTypes))
         ilgen.Emit(OpCodes.Stfld, fgo)
         ilgen.MarkSequencePoint(doc38, 69, 1, 69, 100)
-        'implement initialization code in ctor
         ilgen.Emit(OpCodes.Ldarg_0)
         ilgen.Emit(OpCodes.Newobj, asm.GetType("tokenizer.AST.Tokens.Ident").GetConstructor(Type.EmptyTypes))
         ilgen.Emit(OpCodes.Stfld, m_name)
 
-        'implement initialization code in ctor
         ilgen.MarkSequencePoint(doc38, 70, 1, 70, 100)
         ilgen.Emit(OpCodes.Ret)
 
@@ -67,18 +61,14 @@ Partial Module Module1
     ''' slot longer.
     ''' </summary>
     Public Sub PropertyStmt()
-        'start class
         Dim tpb As TypeBuilder = mdl.DefineType("tokenizer.AST.Stmts.PropertyStmt", TypeAttributes.Public, asm.GetType("tokenizer.AST.Stmts.Stmt"))
-        'implement data structure
         Dim fgo As FieldBuilder = tpb.DefineField("Attrs", asm.GetType("tokenizer.AST.Tokens.Attributes.Attribute").MakeArrayType(), FieldAttributes.Public)
         Dim fgo2 As FieldBuilder = tpb.DefineField("PropertyName", asm.GetType("tokenizer.AST.Tokens.Ident"), FieldAttributes.Public)
-        'implement .ctor
         Dim mtb As ConstructorBuilder = tpb.DefineConstructor(MethodAttributes.Public, CallingConventions.Standard, Type.EmptyTypes)
         Dim ilgen As ILGenerator = mtb.GetILGenerator
         Dim param As ParameterBuilder = mtb.DefineParameter(0, ParameterAttributes.Retval, "")
 
 
-        'implement initialization code in ctor
         ilgen.MarkSequencePoint(doc39, 7, 1, 7, 100)
         ilgen.Emit(OpCodes.Ldarg_0)
         ilgen.Emit(OpCodes.Call, asm.GetType("tokenizer.AST.Stmts.Stmt").GetConstructor(Type.EmptyTypes))
@@ -104,11 +94,9 @@ Partial Module Module1
         ilgen.Emit(OpCodes.Stfld, fgo)
         ilgen.MarkSequencePoint(doc39, 11, 1, 11, 100)
         ilgen.Emit(OpCodes.Ldarg_0)
-        'implement initialization code in ctor
         ilgen.Emit(OpCodes.Newobj, asm.GetType("tokenizer.AST.Tokens.Ident").GetConstructor(Type.EmptyTypes))
         ilgen.Emit(OpCodes.Stfld, fgo2)
 
-        'implement initialization code in ctor
         ilgen.MarkSequencePoint(doc39, 12, 1, 12, 100)
         ilgen.Emit(OpCodes.Ret)
 
@@ -298,17 +286,13 @@ Partial Module Module1
     ''' way as the other statement types.
     ''' </summary>
     Public Sub PropertySetStmt()
-        'start class
         Dim tpb As TypeBuilder = mdl.DefineType("tokenizer.AST.Stmts.PropertySetStmt", TypeAttributes.Public, asm.GetType("tokenizer.AST.Stmts.Stmt"))
-        'implement data structure
         Dim fgo2 As FieldBuilder = tpb.DefineField("Setter", asm.GetType("tokenizer.AST.Tokens.MethodNameTok"), FieldAttributes.Public)
-        'implement .ctor
         Dim mtb As ConstructorBuilder = tpb.DefineConstructor(MethodAttributes.Public, CallingConventions.Standard, Type.EmptyTypes)
         Dim ilgen As ILGenerator = mtb.GetILGenerator
         Dim param As ParameterBuilder = mtb.DefineParameter(0, ParameterAttributes.Retval, "")
 
 
-        'implement initialization code in ctor
         ilgen.MarkSequencePoint(doc39, 61, 1, 61, 100)
         ilgen.Emit(OpCodes.Ldarg_0)
         ilgen.Emit(OpCodes.Call, asm.GetType("tokenizer.AST.Stmts.Stmt").GetConstructor(Type.EmptyTypes))
@@ -326,11 +310,9 @@ Partial Module Module1
         ilgen.Emit(OpCodes.Stfld, asm.GetType("tokenizer.AST.Stmts.Stmt").GetField("Line"))
         ilgen.MarkSequencePoint(doc39, 64, 1, 64, 100)
         ilgen.Emit(OpCodes.Ldarg_0)
-        'implement initialization code in ctor
         ilgen.Emit(OpCodes.Newobj, asm.GetType("tokenizer.AST.Tokens.MethodNameTok").GetConstructor(Type.EmptyTypes))
         ilgen.Emit(OpCodes.Stfld, fgo2)
 
-        'implement initialization code in ctor
         ilgen.MarkSequencePoint(doc39, 65, 1, 65, 100)
         ilgen.Emit(OpCodes.Ret)
 
@@ -342,17 +324,13 @@ Partial Module Module1
     ''' named Getter.
     ''' </summary>
     Public Sub PropertyGetStmt()
-        'start class
         Dim tpb As TypeBuilder = mdl.DefineType("tokenizer.AST.Stmts.PropertyGetStmt", TypeAttributes.Public, asm.GetType("tokenizer.AST.Stmts.Stmt"))
-        'implement data structure
         Dim fgo As FieldBuilder = tpb.DefineField("Getter", asm.GetType("tokenizer.AST.Tokens.MethodNameTok"), FieldAttributes.Public)
-        'implement .ctor
         Dim mtb As ConstructorBuilder = tpb.DefineConstructor(MethodAttributes.Public, CallingConventions.Standard, Type.EmptyTypes)
         Dim ilgen As ILGenerator = mtb.GetILGenerator
         Dim param As ParameterBuilder = mtb.DefineParameter(0, ParameterAttributes.Retval, "")
 
 
-        'implement initialization code in ctor
         ilgen.MarkSequencePoint(doc39, 74, 1, 74, 100)
         ilgen.Emit(OpCodes.Ldarg_0)
         ilgen.Emit(OpCodes.Call, asm.GetType("tokenizer.AST.Stmts.Stmt").GetConstructor(Type.EmptyTypes))
@@ -370,11 +348,9 @@ Partial Module Module1
         ilgen.Emit(OpCodes.Stfld, asm.GetType("tokenizer.AST.Stmts.Stmt").GetField("Line"))
         ilgen.MarkSequencePoint(doc39, 77, 1, 77, 100)
         ilgen.Emit(OpCodes.Ldarg_0)
-        'implement initialization code in ctor
         ilgen.Emit(OpCodes.Newobj, asm.GetType("tokenizer.AST.Tokens.MethodNameTok").GetConstructor(Type.EmptyTypes))
         ilgen.Emit(OpCodes.Stfld, fgo)
 
-        'implement initialization code in ctor
         ilgen.MarkSequencePoint(doc39, 78, 1, 78, 100)
         ilgen.Emit(OpCodes.Ret)
 

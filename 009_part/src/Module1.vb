@@ -78,13 +78,13 @@ Partial Module Module1
     ''' and "[]" is appended again, so whatever was between the brackets is dropped.
     ''' </summary>
     Public Function MakeGetType(ByVal TypeName As String) As Type
-        Dim bools_array_code As Boolean = False
+        Dim isArray As Boolean = False
         Dim it, index, lim As Integer
         ' "[[]" matches a literal "[", so this accepts any name that contains "[" and ends in "]".
         If TypeName Like "*[[]*]" Then
             Dim st() As String = TypeName.Split(New Char() {"["c, "]"c})
             TypeName = st(0)
-            bools_array_code = True
+            isArray = True
         End If
         index = -1
         it = -1
@@ -101,13 +101,13 @@ Partial Module Module1
         If index <> -1 Then
             ' impstr and impasm are parallel arrays. This index is only right if addstr and addasm
             ' were called in pairs, in the same order.
-            Dim job As System.Reflection.Assembly = impasm(index)
-            If bools_array_code Then
+            Dim importAsm As System.Reflection.Assembly = impasm(index)
+            If isArray Then
                 TypeName = TypeName & "[]"
             End If
-            ret = job.GetType(TypeName)
+            ret = importAsm.GetType(TypeName)
         Else
-            If bools_array_code Then
+            If isArray Then
                 TypeName = TypeName & "[]"
             End If
             ' A name without an assembly part is searched only in the calling assembly and

@@ -78,7 +78,6 @@ Partial Module Module1
     coni.Emit(OpCodes.Ldarg_0)
     coni.Emit(OpCodes.Call, _
     asm.GetType("tokenizer.AST.Tokens.Literals.NumberLiteral").GetConstructor(Type.EmptyTypes))
-    'Next param
     coni.MarkSequencePoint(doc9, 163, 1, 163, 100)
     coni.Emit(OpCodes.Ldarg_0)
     ' Argument 0 is the instance, so argument 1 is the literal text passed by the caller.
@@ -86,28 +85,24 @@ Partial Module Module1
     Typ = GetType(String)
     coni.Emit(OpCodes.Stfld, _
     asm.GetType("tokenizer.AST.Tokens.Literals.NumberLiteral").GetField("Value"))
-    'Next param
     coni.MarkSequencePoint(doc9, 164, 1, 164, 100)
     coni.Emit(OpCodes.Ldarg_0)
     coni.Emit(OpCodes.Ldc_I4, 0)
     Typ = GetType(Int32)
     coni.Emit(OpCodes.Stfld, _
     asm.GetType("tokenizer.AST.Tokens.Literals.NumberLiteral").GetField("Line"))
-    'Next param
     coni.MarkSequencePoint(doc9, 165, 1, 165, 100)
     ' NumVal is set to 0 here as well; only Value receives the text.
     coni.Emit(OpCodes.Ldarg_0)
     coni.Emit(OpCodes.Ldc_I4, 0)
     Typ = GetType(Int16)
     coni.Emit(OpCodes.Stfld, NumVal)
-    'Next param
     coni.MarkSequencePoint(doc9, 166, 1, 166, 100)
     coni.Emit(OpCodes.Ldarg_0)
     coni.Emit(OpCodes.Ldc_I4, 0)
     Typ = GetType(Boolean)
     coni.Emit(OpCodes.Stfld, _
     asm.GetType("tokenizer.AST.Tokens.Literals.NumberLiteral").GetField("Conv"))
-    'Next param
     coni.MarkSequencePoint(doc9, 167, 1, 167, 100)
     coni.Emit(OpCodes.Ldarg_0)
     ' As in the parameterless constructor, a new TypeTok is created for this instance.
@@ -115,7 +110,6 @@ Partial Module Module1
     asm.GetType("tokenizer.AST.Tokens.TypeToks.TypeTok").GetConstructor(Type.EmptyTypes))
     coni.Emit(OpCodes.Stfld, _
     asm.GetType("tokenizer.AST.Tokens.Literals.NumberLiteral").GetField("TTok"))
-    'Done
     coni.MarkSequencePoint(doc9, 168, 1, 168, 100)
     coni.Emit(OpCodes.Ret)
     ' CreateType bakes the type, so no member can be added after this. It has to come after both
@@ -182,41 +176,35 @@ Partial Module Module1
     coni.Emit(OpCodes.Ldarg_0)
     coni.Emit(OpCodes.Call, _
     asm.GetType("tokenizer.AST.Tokens.Literals.NumberLiteral").GetConstructor(Type.EmptyTypes))
-    'Next param
     coni.MarkSequencePoint(doc9, 187, 1, 187, 100)
     coni.Emit(OpCodes.Ldarg_0)
     coni.Emit(OpCodes.Ldarg, 1)
     Typ = GetType(String)
     coni.Emit(OpCodes.Stfld, _
     asm.GetType("tokenizer.AST.Tokens.Literals.NumberLiteral").GetField("Value"))
-    'Next param
     coni.MarkSequencePoint(doc9, 188, 1, 188, 100)
     coni.Emit(OpCodes.Ldarg_0)
     coni.Emit(OpCodes.Ldc_I4, 0)
     Typ = GetType(Int32)
     coni.Emit(OpCodes.Stfld, _
     asm.GetType("tokenizer.AST.Tokens.Literals.NumberLiteral").GetField("Line"))
-    'Next param
     coni.MarkSequencePoint(doc9, 189, 1, 189, 100)
     coni.Emit(OpCodes.Ldarg_0)
     coni.Emit(OpCodes.Ldc_I8, CType(0, Int64))
     Typ = GetType(Int64)
     coni.Emit(OpCodes.Stfld, NumVal)
-    'Next param
     coni.MarkSequencePoint(doc9, 190, 1, 190, 100)
     coni.Emit(OpCodes.Ldarg_0)
     coni.Emit(OpCodes.Ldc_I4, 0)
     Typ = GetType(Boolean)
     coni.Emit(OpCodes.Stfld, _
     asm.GetType("tokenizer.AST.Tokens.Literals.NumberLiteral").GetField("Conv"))
-    'Next param
     coni.MarkSequencePoint(doc9, 191, 1, 191, 100)
     coni.Emit(OpCodes.Ldarg_0)
     coni.Emit(OpCodes.Newobj, _
     asm.GetType("tokenizer.AST.Tokens.TypeToks.TypeTok").GetConstructor(Type.EmptyTypes))
     coni.Emit(OpCodes.Stfld, _
     asm.GetType("tokenizer.AST.Tokens.Literals.NumberLiteral").GetField("TTok"))
-    'Done
     coni.MarkSequencePoint(doc9, 192, 1, 192, 100)
     coni.Emit(OpCodes.Ret)
     LongLit.CreateType()
@@ -281,41 +269,35 @@ Partial Module Module1
     coni.Emit(OpCodes.Ldarg_0)
     coni.Emit(OpCodes.Call, _
     asm.GetType("tokenizer.AST.Tokens.Literals.NumberLiteral").GetConstructor(Type.EmptyTypes))
-    'Next param
     coni.MarkSequencePoint(doc9, 211, 1, 211, 100)
     coni.Emit(OpCodes.Ldarg_0)
     coni.Emit(OpCodes.Ldarg, 1)
     Typ = GetType(String)
     coni.Emit(OpCodes.Stfld, _
     asm.GetType("tokenizer.AST.Tokens.Literals.NumberLiteral").GetField("Value"))
-    'Next param
     coni.MarkSequencePoint(doc9, 212, 1, 212, 100)
     coni.Emit(OpCodes.Ldarg_0)
     coni.Emit(OpCodes.Ldc_I4, 0)
     Typ = GetType(Int32)
     coni.Emit(OpCodes.Stfld, _
     asm.GetType("tokenizer.AST.Tokens.Literals.NumberLiteral").GetField("Line"))
-    'Next param
     coni.MarkSequencePoint(doc9, 213, 1, 213, 100)
     coni.Emit(OpCodes.Ldarg_0)
     coni.Emit(OpCodes.Ldc_R4, CType(0, Single))
     Typ = GetType(Single)
     coni.Emit(OpCodes.Stfld, NumVal)
-    'Next param
     coni.MarkSequencePoint(doc9, 214, 1, 214, 100)
     coni.Emit(OpCodes.Ldarg_0)
     coni.Emit(OpCodes.Ldc_I4, 0)
     Typ = GetType(Boolean)
     coni.Emit(OpCodes.Stfld, _
     asm.GetType("tokenizer.AST.Tokens.Literals.NumberLiteral").GetField("Conv"))
-    'Next param
     coni.MarkSequencePoint(doc9, 215, 1, 215, 100)
     coni.Emit(OpCodes.Ldarg_0)
     coni.Emit(OpCodes.Newobj, _
     asm.GetType("tokenizer.AST.Tokens.TypeToks.TypeTok").GetConstructor(Type.EmptyTypes))
     coni.Emit(OpCodes.Stfld, _
     asm.GetType("tokenizer.AST.Tokens.Literals.NumberLiteral").GetField("TTok"))
-    'Done
     coni.MarkSequencePoint(doc9, 216, 1, 216, 100)
     coni.Emit(OpCodes.Ret)
     FloatLit.CreateType()
