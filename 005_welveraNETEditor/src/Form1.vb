@@ -56,8 +56,8 @@ Public Class Form1
             doparse = True
         End Try
         ' The window title shows the part of the path after the last backslash.
-        Dim line1 = StringParserArrDs(address.Text, {"\"})
-        Me.Text = "welvera.NET Editor - " + line1(UBound(line1))
+        Dim pathParts = StringParserArrDs(address.Text, {"\"})
+        Me.Text = "welvera.NET Editor - " + pathParts(UBound(pathParts))
     End Sub
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -123,7 +123,6 @@ Public Class Form1
         ' back to the exact line: "a(b)" gives "a", "(", "b", ")" and an empty end part.
         Dim exp As New Regex("([ \t{}()<>:;$,])")
         Dim substrings() As String = exp.Split(line)
-        Dim ending As Boolean = endingb
         ' Tracks whether a quote opened on this line is still open. It starts False on every call,
         ' so a string never carries over to the next line.
         Dim cont As Boolean = False
@@ -134,7 +133,7 @@ Public Class Form1
         ' trailing newline.
         Dim lineStart As Integer = code.SelectionStart
         Dim at As Integer = lineStart
-        Dim inserted As String = If(ending, line, line & vbLf)
+        Dim inserted As String = If(endingb, line, line & vbLf)
         code.SelectedText = inserted
         For i As Integer = 0 To substrings.Length - 1
             Dim substring As String = substrings(i)
@@ -238,13 +237,13 @@ Public Class Form1
                     cont = False
                 End If
             End If
-            Dim sd As Boolean = False
+            Dim isDelimiter As Boolean = False
             For Each x In DelimeterChars 'Compare with each item in the array of delemeters
                 If CurrentChar = x Then
-                    sd = True
+                    isDelimiter = True
                 End If
             Next
-            If sd = True Then
+            If isDelimiter = True Then
                 If cont = False Then
                     If Not Temp = "" Then
                         ReDim Preserve TempArray(UBound(TempArray) + 1)
@@ -336,7 +335,6 @@ Public Class Form1
                         ' The length runs from this token to the end of the line. For a line at 10
                         ' and a token at 14 in a 20-character line, 16 characters turn green.
                         Dim len As Integer = line.Length - (k - n)
-                        Dim rest As String = code.Text.Substring(k, len)
                         code.SelectionStart = k
                         code.SelectionLength = len
                         code.SelectionColor = Color.Green
@@ -438,17 +436,17 @@ Public Class Form1
         End Try
         Dim lines As String() = rich.Text.Split(vbLf)
         rich.Dispose()
-        Dim namem As String = ""
+        Dim asmName As String = ""
         Dim type As String = ""
         For Each line In lines
             If line Like "assembly *" Then
                 Dim args As String() = StringParserArrDs(line, {" "})
                 If args.Length = 2 Then
-                    namem = args(1)
+                    asmName = args(1)
                     type = "exe"
                     Exit For
                 ElseIf args.Length = 3 = True Then
-                    namem = args(1)
+                    asmName = args(1)
                     type = args(2)
                 End If
                 Exit For
@@ -479,7 +477,7 @@ Public Class Form1
             ' bare name.
             If Not s.Contains("\") Then path = "."
             Try
-                System.Diagnostics.Process.Start(path + "\" + namem + "." + type)
+                System.Diagnostics.Process.Start(path + "\" + asmName + "." + type)
             Catch ex As Exception
                 MsgBox(ex.Message)
             End Try

@@ -82,9 +82,9 @@ Public Class Form2
         ' The editor text is written over the file and read back, so the compiler gets exactly
         ' what is on disk.
         My.Computer.FileSystem.WriteAllText(address.Text, code.Text, False)
-        Dim x As String = My.Computer.FileSystem.ReadAllText(address.Text)
+        Dim source As String = My.Computer.FileSystem.ReadAllText(address.Text)
 
-        Dim comp_result As CodeDom.Compiler.CompilerResults = VbProvider.CompileAssemblyFromSource(comp_params, x)
+        Dim comp_result As CodeDom.Compiler.CompilerResults = VbProvider.CompileAssemblyFromSource(comp_params, source)
 
         ' Outputs. Warnings alone still give Success; with errors, they are listed too.
         If comp_result.Errors.HasErrors Then
@@ -121,18 +121,18 @@ Public Class Form2
         ' Same rebuild as OpenCode. doparse stays False until every line has been appended.
         doparse = False
         If code.Text <> "" Then
-            ' RichTextBox stores line breaks as Chr(10), so this split gives one element per
+            ' RichTextBox stores line breaks as vbLf, so this split gives one element per
             ' visible line.
-            Dim stra() As String = code.Text.Split(CChar(Chr(10)))
+            Dim lines() As String = code.Text.Split(vbLf)
             code.Clear()
-            Dim animal As String
-            Dim Random As Integer
-            For Random = 0 To stra.Length - 1
-                animal = stra(Random)
-                If Random = stra.Length - 1 Then
-                    ParseAll(animal, True)
+            Dim line As String
+            Dim i As Integer
+            For i = 0 To lines.Length - 1
+                line = lines(i)
+                If i = lines.Length - 1 Then
+                    ParseAll(line, True)
                 Else
-                    ParseAll(animal, False)
+                    ParseAll(line, False)
                 End If
             Next
         End If
@@ -145,8 +145,8 @@ Public Class Form2
 
     Private Sub RunToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RunToolStripMenuItem.Click
         Try
-            Dim blah() As String = StringParserArrDs(address.Text, {"."})
-            Process.Start(blah(0) & ".exe")
+            Dim nameParts() As String = StringParserArrDs(address.Text, {"."})
+            Process.Start(nameParts(0) & ".exe")
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -179,16 +179,16 @@ Public Class Form2
             code.LoadFile(address.Text, RichTextBoxStreamType.PlainText)
 
             If code.Text <> "" Then
-                Dim stra() As String = code.Text.Split(CChar(Chr(10)))
+                Dim lines() As String = code.Text.Split(vbLf)
                 code.Clear()
-                Dim animal As String
-                Dim Random As Integer
-                For Random = 0 To stra.Length - 1
-                    animal = stra(Random)
-                    If Random = stra.Length - 1 Then
-                        ParseAll(animal, True)
+                Dim line As String
+                Dim i As Integer
+                For i = 0 To lines.Length - 1
+                    line = lines(i)
+                    If i = lines.Length - 1 Then
+                        ParseAll(line, True)
                     Else
-                        ParseAll(animal, False)
+                        ParseAll(line, False)
                     End If
                 Next
             End If
@@ -199,38 +199,38 @@ Public Class Form2
             doparse = True
         End Try
 
-        Dim o() As String = StringParserArrDs(address.Text, New String() _
+        Dim pathParts() As String = StringParserArrDs(address.Text, New String() _
         {"\"})
 
         ' The last path piece is the file name shown in the title bar.
-        Me.Text = "Visual Basic.NET Editor" & " - " & o(UBound(o))
+        Me.Text = "Visual Basic.NET Editor" & " - " & pathParts(UBound(pathParts))
     End Sub
 
     Private Function SaveCode() As Boolean
 
-        Dim o As String = address.Text
+        Dim address1 As String = address.Text
         Try
             ' The folder only needs creating when the file itself does not exist yet.
-            If Not My.Computer.FileSystem.FileExists(o) Then
-                Dim thing As Integer = 0
-                Dim thing2 As Integer
-                ' thing ends up at the index of the last backslash.
-                For thing2 = 0 To o.Length - 1
-                    Dim a As String = o(thing2)
+            If Not My.Computer.FileSystem.FileExists(address1) Then
+                Dim ending As Integer = 0
+                Dim i As Integer
+                ' ending ends up at the index of the last backslash.
+                For i = 0 To address1.Length - 1
+                    Dim a As String = address1(i)
                     If a = "\" Then
-                        thing = thing2
+                        ending = i
                     End If
                 Next
-                Dim ASS As String = ""
-                Dim TH As Integer
+                Dim folder As String = ""
+                Dim j As Integer
                 ' Copies up to and including that backslash. "C:\src\app\m.vb" gives
                 ' "C:\src\app\". A bare name has no folder to make.
-                For TH = 0 To thing
-                    ASS = ASS & o(TH)
+                For j = 0 To ending
+                    folder = folder & address1(j)
                 Next
 
-                If o.Contains("\") AndAlso Not My.Computer.FileSystem.DirectoryExists(ASS) Then
-                    My.Computer.FileSystem.CreateDirectory(ASS)
+                If address1.Contains("\") AndAlso Not My.Computer.FileSystem.DirectoryExists(folder) Then
+                    My.Computer.FileSystem.CreateDirectory(folder)
                 End If
             End If
             code.SaveFile(address.Text, RichTextBoxStreamType.PlainText)
@@ -253,11 +253,11 @@ Public Class Form2
         ' builds nothing.
         If Not SaveCode() Then Exit Sub
 
-        Dim blah() As String = StringParserArrDs(address.Text, {"."})
+        Dim nameParts() As String = StringParserArrDs(address.Text, {"."})
 
         ' Build_VB adds ".exe" to this base name, and Run starts the same split's first piece plus
         ' ".exe". Both must build the name the same way or Run starts a different file.
-        Build_VB(blah(0))
+        Build_VB(nameParts(0))
 
     End Sub
 
@@ -268,19 +268,17 @@ Public Class Form2
 
         Dim Result As String() = spaceSplitter.Split(line)
 
-        Dim segmentendb As Boolean = endingb
-
-        Dim iscomment As Boolean = False
+        Dim instring As Boolean = False
 
         ' Mono's RichTextBox keeps no colour or font set at an empty caret, so the line is inserted
-        ' first and each segment is selected in turn: what is set below applies to it. Chr(10)
+        ' first and each segment is selected in turn: what is set below applies to it. vbLf
         ' goes in with every line but the last, so the rebuilt text has as many lines as the split
         ' gave; one added after the colouring would leave empty runs behind it (see ParseLine).
         Dim lineStart As Integer = code.SelectionStart
         Dim at As Integer = lineStart
         Dim inserted As String = line
-        If segmentendb = False Then
-            inserted = line & Chr(10)
+        If endingb = False Then
+            inserted = line & vbLf
         End If
         code.SelectedText = inserted
 
@@ -299,9 +297,9 @@ Public Class Form2
                 Dim endingindex As Integer = at - lineStart
                 If endingindex = 0 Or endingindex > 0 Then
 
-                    Dim newsystr As String = line.Substring(endingindex, line.Length - endingindex)
+                    Dim rest As String = line.Substring(endingindex, line.Length - endingindex)
 
-                    code.Select(lineStart + endingindex, newsystr.Length)
+                    code.Select(lineStart + endingindex, rest.Length)
                     code.SelectionColor = Color.Green
                     code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Regular)
 
@@ -309,14 +307,14 @@ Public Class Form2
                 Exit For
             ElseIf segment Like """*" Then
 
-                If iscomment = True Then
-                    iscomment = False
+                If instring = True Then
+                    instring = False
                 Else
-                    iscomment = True
+                    instring = True
                 End If
 
                 If segment Like """*""" Then
-                    iscomment = False
+                    instring = False
                 End If
 
                 code.SelectionColor = Color.IndianRed
@@ -326,20 +324,20 @@ Public Class Form2
 
                 code.SelectionColor = Color.IndianRed
                 code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
-                iscomment = False
+                instring = False
 
             End If
 
             If segment Like "'*" Then
 
-                If iscomment = True Then
-                    iscomment = False
+                If instring = True Then
+                    instring = False
                 Else
-                    iscomment = True
+                    instring = True
                 End If
 
                 If segment Like "'*'" Then
-                    iscomment = False
+                    instring = False
                 End If
 
                 code.SelectionColor = Color.IndianRed
@@ -350,18 +348,18 @@ Public Class Form2
 
                 code.SelectionColor = Color.IndianRed
                 code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
-                iscomment = False
+                instring = False
 
             End If
 
-            If iscomment = True Then
+            If instring = True Then
 
                 code.SelectionColor = Color.IndianRed
                 code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
 
             End If
 
-            If iscomment = False Then
+            If instring = False Then
 
 
                 Dim h As Integer
@@ -426,8 +424,8 @@ Public Class Form2
             ' Setup StoredChar as the next char to read
             StoredChar = StringToParse(Counting)
 
-            ' Each Chr(34) toggles stringopen, so delimiters between a pair of quotes are kept.
-            If StoredChar = Chr(34) Then
+            ' Each double quote toggles stringopen, so delimiters between a pair of quotes are kept.
+            If StoredChar = """" Then
                 If stringopen = False Then
                     stringopen = True
                 ElseIf stringopen = True Then
@@ -436,16 +434,16 @@ Public Class Form2
             End If
 
             ' Check whether StoredChar is one of the delimiter chars passed into the Function
-            Dim chars As Boolean = False
+            Dim isDelimiter As Boolean = False
             For Each Letter As String In DelimeterChars
 
                 If StoredChar = Letter Then
-                    chars = True
+                    isDelimiter = True
                 End If
 
             Next
 
-            If chars = True Then
+            If isDelimiter = True Then
 
                 If stringopen = False Then
 
@@ -484,12 +482,12 @@ Public Class Form2
         ' end of that line then puts the caret behind the break, and what is typed lands on the
         ' next line. So right after a line break, the break is selected and put back, which drops
         ' those runs.
-        If doparse = True And code.SelectionStart > 0 AndAlso code.Text.Chars(code.SelectionStart - 1) = Chr(10) Then
+        If doparse = True And code.SelectionStart > 0 AndAlso code.Text.Chars(code.SelectionStart - 1) = vbLf Then
 
             Dim caretpos As Integer = code.SelectionStart
             doparse = False
             code.Select(caretpos - 1, 1)
-            code.SelectedText = Chr(10)
+            code.SelectedText = vbLf
             doparse = True
             code.Select(caretpos, 0)
 
@@ -517,9 +515,9 @@ Public Class Form2
             caretstart = code.SelectionStart - 1
 
             ' Walks back from the character before the caret to the one after the previous
-            ' Chr(10).
+            ' vbLf.
             Do Until caretstart < 1
-                If code.Text.Chars(caretstart) = Chr(10) Then
+                If code.Text.Chars(caretstart) = vbLf Then
                     caretstart += 1
                     Exit Do
                 Else
@@ -528,10 +526,10 @@ Public Class Form2
                 caretstart -= 1
             Loop
 
-            ' When no Chr(10) follows the caret, the For loop ends with caretend equal to
+            ' When no vbLf follows the caret, the For loop ends with caretend equal to
             ' code.Text.Length, so the substring runs to the end of the text.
             For caretend = code.SelectionStart To code.Text.Length - 1
-                If code.Text.Chars(caretend) = Chr(10) Then
+                If code.Text.Chars(caretend) = vbLf Then
                     Exit For
                 End If
             Next
@@ -560,9 +558,9 @@ Public Class Form2
 
             If i = 0 Or i > 0 Then
 
-                ' iscomment marks being inside a double-quoted string across words. A word that
+                ' instring marks being inside a double-quoted string across words. A word that
                 ' both opens and closes the quotes, such as "abc", leaves it False.
-                Dim iscomment As Boolean = False
+                Dim instring As Boolean = False
 
                 Dim word As String
                 For Each word In rawwords
@@ -581,7 +579,6 @@ Public Class Form2
                         ' 20-character line with the quote at offset 8 gives 12.
                         rawlen = line.Length - (i - caretstart)
 
-                        Dim newsystr As String = code.Text.Substring(i, rawlen)
                         code.SelectionStart = i
                         code.SelectionLength = rawlen
 
@@ -592,14 +589,14 @@ Public Class Form2
 
                     ElseIf word Like """*" Then
 
-                        If iscomment = True Then
-                            iscomment = False
+                        If instring = True Then
+                            instring = False
                         Else
-                            iscomment = True
+                            instring = True
                         End If
 
                         If word Like """*""" Then
-                            iscomment = False
+                            instring = False
                         End If
 
                         code.SelectionColor = Color.IndianRed
@@ -609,20 +606,20 @@ Public Class Form2
 
                         code.SelectionColor = Color.IndianRed
                         code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
-                        iscomment = False
+                        instring = False
 
                     End If
 
                     If word Like "'*" Then
 
-                        If iscomment = True Then
-                            iscomment = False
+                        If instring = True Then
+                            instring = False
                         Else
-                            iscomment = True
+                            instring = True
                         End If
 
                         If word Like "'*'" Then
-                            iscomment = False
+                            instring = False
                         End If
 
                         code.SelectionColor = Color.IndianRed
@@ -633,18 +630,18 @@ Public Class Form2
 
                         code.SelectionColor = Color.IndianRed
                         code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
-                        iscomment = False
+                        instring = False
 
                     End If
 
-                    If iscomment = True Then
+                    If instring = True Then
 
                         code.SelectionColor = Color.IndianRed
                         code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Bold)
 
                     End If
 
-                    If iscomment = False Then
+                    If instring = False Then
 
                         Dim h As Integer
                         For h = 0 To keywords.Length - 1
