@@ -1,5 +1,4 @@
 using System;
-using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using System.IO;
 
@@ -12,7 +11,6 @@ class Program
 
 }
 
-[StructLayout(LayoutKind.Auto, CharSet = CharSet.Auto)]
 public class Module1
 {
 	public static void main()

@@ -10,7 +10,6 @@ public class StmtOptimizer
     //注释标记ParserFlags.CmtFlag
     //NoOpt标记ParserFlags.NoOptFlag
 
-    bool t1 = true;
     int i = -1;
     int l = stm.Tokens.Length;
 
@@ -31,10 +30,10 @@ public class StmtOptimizer
 
       // Checked before each token, so a marker set while optimizing a token stops the tokens after
       // it.
-      if (ParserFlags.CmtFlag == t1)
+      if (ParserFlags.CmtFlag)
         break;
 
-      if (ParserFlags.NoOptFlag == t1)
+      if (ParserFlags.NoOptFlag)
         break;
 
       tokOpt = new TokenOptimizer();

@@ -9,7 +9,6 @@ class Program
 
 }
 
-[System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Auto, CharSet = System.Runtime.InteropServices.CharSet.Auto)]
 public class Module1
 {
     public static XElement makenode(string a)
@@ -20,8 +19,7 @@ public class Module1
         // name, or Get throws.
         name = XName.Get(a, "");
         node = new XElement(name);
-        var _functionReturnValue = node;
-        return _functionReturnValue;
+        return node;
     }
 
     public static XAttribute makeattr(string a, string b)
@@ -29,22 +27,19 @@ public class Module1
         XName name;
         XAttribute attr;
         name = XName.Get(a, "");
-        attr = new XAttribute(name, (object)b);
-        var _functionReturnValue = attr;
-        return _functionReturnValue;
+        attr = new XAttribute(name, b);
+        return attr;
     }
 
     public static XElement addattr(XElement a, XAttribute b)
     {
-        a.Add((object)b);
-        var _functionReturnValue = a;
-        return _functionReturnValue;
+        a.Add(b);
+        return a;
     }
     public static XElement addnode(XElement a, XElement b)
     {
-        a.Add((object)b);
-        var _functionReturnValue = a;
-        return _functionReturnValue;
+        a.Add(b);
+        return a;
     }
 
     public static XElement setval(XElement a, string b)
@@ -52,8 +47,7 @@ public class Module1
         // Setting Value replaces every child node with one text node, so it must run before
         // addnode on the same element, or the children are lost.
         a.Value = b;
-        var _functionReturnValue = a;
-        return _functionReturnValue;
+        return a;
     }
 
     public static void main()
@@ -84,10 +78,10 @@ public class Module1
         countNode = setval(countNode, "1");
         counterNode = addnode(counterNode, countNode);
         names = addnode(names, counterNode);
-        string hpe;
+        string xmlout;
         // ToString gives indented XML without an XML declaration.
-        hpe = names.ToString();
-        System.Console.WriteLine(hpe);
+        xmlout = names.ToString();
+        System.Console.WriteLine(xmlout);
         // Waits for a key so the output stays on screen.
         System.Console.ReadKey();
     }
