@@ -144,12 +144,9 @@ Public Class Form1
             ' tokens after it are not coloured one by one.
             If substring = "//" OrElse substring.StartsWith("//") Then
                 Dim start As Integer = at - lineStart
-                If start = 0 Or start > 0 Then
-                    Dim rest As String = line.Substring(start, line.Length - start)
-                    code.Select(lineStart + start, rest.Length)
-                    code.SelectionColor = Color.Green
-                    code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Regular)
-                End If
+                code.Select(at, line.Length - start)
+                code.SelectionColor = Color.Green
+                code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Regular)
                 Exit For
             End If
             If substring Like """*" Then

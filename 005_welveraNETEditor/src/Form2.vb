@@ -276,10 +276,7 @@ Public Class Form2
         ' gave; one added after the colouring would leave empty runs behind it (see ParseLine).
         Dim lineStart As Integer = code.SelectionStart
         Dim at As Integer = lineStart
-        Dim inserted As String = line
-        If endingb = False Then
-            inserted = line & vbLf
-        End If
+        Dim inserted As String = If(endingb, line, line & vbLf)
         code.SelectedText = inserted
 
         Dim i As Integer
@@ -295,15 +292,9 @@ Public Class Form2
             ' every later segment, so the loop stops here.
             If segment = "'" OrElse segment.StartsWith("'") Then
                 Dim endingindex As Integer = at - lineStart
-                If endingindex = 0 Or endingindex > 0 Then
-
-                    Dim rest As String = line.Substring(endingindex, line.Length - endingindex)
-
-                    code.Select(lineStart + endingindex, rest.Length)
-                    code.SelectionColor = Color.Green
-                    code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Regular)
-
-                End If
+                code.Select(at, line.Length - endingindex)
+                code.SelectionColor = Color.Green
+                code.SelectionFont = New Font("Lucida Console", 10, FontStyle.Regular)
                 Exit For
             ElseIf segment Like """*" Then
 
